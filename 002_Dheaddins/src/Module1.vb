@@ -18,7 +18,7 @@ Module Module1
     Public oHostApp As Object
     Public Declare Function SendMessage Lib "USER32" Alias "SendMessageA" (ByVal hWnd As IntPtr, ByVal Msg As IntPtr, ByVal wParam As Integer, ByVal lParam As Integer) As Long
     Private Const VBNET_WINDOWTITLE_SERVER As String = "VBNET-MessageServer"
-    Private Declare Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As String) As IntPtr
+    Private Declare Function FindWindow Lib "user32" Alias "FindWindowA" (<Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpClassName As String, ByVal lpWindowName As String) As IntPtr
     Private hwndTarget As IntPtr = IntPtr.Zero
     Private MessageId As System.IntPtr = IntPtr.Zero
     Private memPointer As System.IntPtr = IntPtr.Zero

@@ -14,7 +14,7 @@ Module StartupModule
     ' Declarations for VBNET
     '
     'Retrieve a window handle by window class name
-    Private Declare Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lpClassName As String, _
+    Private Declare Function FindWindow Lib "user32" Alias "FindWindowA" (<MarshalAs(UnmanagedType.LPStr)> ByVal lpClassName As String, _
                                                                           ByVal lpWindowName As String) As IntPtr
     'Send a standard Windows message to a window
     'We named this function exactly the same as the Windows API function.

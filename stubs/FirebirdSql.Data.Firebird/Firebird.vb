@@ -175,6 +175,7 @@ Namespace FirebirdSql.Data.Firebird
         Implements IDisposable
 
         Private inner As FbClient.FbDataAdapter
+        Private builder As FbClient.FbCommandBuilder
         Friend HasBuilder As Boolean
         Public Property SelectCommand As FbCommand
         Public Property DeleteCommand As FbCommand
@@ -189,16 +190,12 @@ Namespace FirebirdSql.Data.Firebird
 
         Public Function Fill(dataSet As DataSet, startRecord As Integer, maxRecords As Integer, srcTable As String) As Integer
             inner = New FbClient.FbDataAdapter(SelectCommand.ToClient()) With {.MissingSchemaAction = MissingSchemaAction}
+            If HasBuilder Then builder = New FbClient.FbCommandBuilder(inner)
             Return inner.Fill(dataSet, startRecord, maxRecords, srcTable)
         End Function
 
-        ''' <summary>Sends the added, changed and deleted rows with the commands that the command builder makes.</summary>
+        ''' <summary>Sends the changed rows, with the commands that the command builder makes.</summary>
         Public Function Update(dataSet As DataSet, srcTable As String) As Integer
-            If HasBuilder Then
-                Using builder As New FbClient.FbCommandBuilder(inner)
-                    Return inner.Update(dataSet, srcTable)
-                End Using
-            End If
             Return inner.Update(dataSet, srcTable)
         End Function
 

@@ -3,7 +3,8 @@ Imports System.Reflection
 ''' <summary>
 ''' Test helper: answers the modal dialogs that the code under test opens on this thread. Each
 ''' message box is recorded as "caption: text" and answered with the next button text of the
-''' queue ("OK" when the queue is empty); any other form is handed to OnForm once.
+''' queue ("OK" when the queue is empty); any other form is handed to OnForm once, from its
+''' message loop.
 ''' </summary>
 Public Class ModalDialogs
     Implements IDisposable
@@ -32,7 +33,8 @@ Public Class ModalDialogs
                 Dim buttons = CType(f.GetType().GetField("buttons", flags).GetValue(f), Button())
                 buttons.First(Function(b) b IsNot Nothing AndAlso b.Text.Replace("&", "") = answer).PerformClick()
             ElseIf OnForm IsNot Nothing Then
-                OnForm(f)
+                ' Run from the form's own message loop, so that this timer answers what it opens.
+                f.BeginInvoke(OnForm, f)
             End If
         Next
     End Sub

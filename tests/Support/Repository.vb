@@ -1,0 +1,40 @@
+Imports FirebirdSql.Data.FirebirdClient
+
+''' <summary>
+''' Test helper: a repository of its own under a temporary Apppath, set up by the DHE stand-in,
+''' and a running process named DHE while Running is True.
+''' </summary>
+Public Class Repository
+    Implements IDisposable
+
+    Public ReadOnly Apppath As String = Path.Combine(Path.GetTempPath(), "repo" & Guid.NewGuid().ToString("N"))
+    Private dhe As Process
+
+    Public Sub New(Optional running As Boolean = True)
+        Dim schema = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "schema", "docsdb.sql")
+        DheSetup.DheSetup.Setup(Apppath, schema)
+        If running Then
+            File.Copy("/bin/sleep", Path.Combine(Apppath, "DHE"))
+            dhe = Process.Start(Path.Combine(Apppath, "DHE"), "300")
+        End If
+    End Sub
+
+    ''' <summary>The rows of a query on one of the databases ("db" or "DV Docs"), each as name -> value.</summary>
+    Public Function Rows(sql As String, Optional folder As String = "db") As List(Of Dictionary(Of String, Object))
+        Dim result As New List(Of Dictionary(Of String, Object))
+        Using conn As New FbConnection(DheSetup.DheSetup.ConnectionString(Path.Combine(Apppath, folder, "docsdb.fdb")))
+            conn.Open()
+            Using r = New FbCommand(sql, conn).ExecuteReader()
+                While r.Read()
+                    result.Add(Enumerable.Range(0, r.FieldCount).ToDictionary(Function(i) r.GetName(i).ToLowerInvariant(), Function(i) r.GetValue(i)))
+                End While
+            End Using
+        End Using
+        Return result
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If dhe IsNot Nothing Then dhe.Kill() : dhe.WaitForExit()
+        Directory.Delete(Apppath, True)
+    End Sub
+End Class
