@@ -33,6 +33,19 @@ Public Class Repository
         Return result
     End Function
 
+    ''' <summary>Runs a statement with its @parameters taken in order from values.</summary>
+    Public Sub Execute(sql As String, ParamArray values() As Object)
+        Using conn As New FbConnection(DheSetup.DheSetup.ConnectionString(Path.Combine(Apppath, "db", "docsdb.fdb")))
+            conn.Open()
+            Dim cmd As New FbCommand(sql, conn)
+            Dim names = Text.RegularExpressions.Regex.Matches(sql, "@\w+")
+            For i = 0 To values.Length - 1
+                cmd.Parameters.AddWithValue(names(i).Value, values(i))
+            Next
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         If dhe IsNot Nothing Then dhe.Kill() : dhe.WaitForExit()
         Directory.Delete(Apppath, True)

@@ -1,0 +1,165 @@
+Imports Extensibility
+Imports OfficeStandIn
+
+Public Class AddinTests
+    Implements IDisposable
+
+    Private Const Button As String = "Save to Docsvault Home"
+    Private ReadOnly work As String = Path.Combine(Path.GetTempPath(), "doc" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly workFolder As String = Path.Combine(Path.GetTempPath(), "DHEwork")
+    Private repo As Repository
+
+    Public Sub New()
+        Directory.CreateDirectory(work)
+        If Directory.Exists(workFolder) Then Directory.Delete(workFolder, True)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If repo IsNot Nothing Then repo.Dispose()
+        Directory.Delete(work, True)
+    End Sub
+
+    Private Function Connected(host As String) As OfficeApplication
+        Dim app = OfficeApplication.Create(host)
+        Dim custom As Array = New Object() {}
+        Dim addin As New Connect()
+        addin.OnConnection(app, ext_ConnectMode.ext_cm_Startup, addin, custom)
+        addin.OnStartupComplete(custom)
+        Return app
+    End Function
+
+    Private Function FileBar(app As OfficeApplication) As String()
+        Return app.CommandBars("File").Controls.Captions()
+    End Function
+
+    Private Function Document(name As String, content As String) As String
+        File.WriteAllText(Path.Combine(work, name), content)
+        Return Path.Combine(work, name)
+    End Function
+
+    ''' <summary>Runs the host example on a document; in the dialog, selects the node path and saves under the given name.</summary>
+    Private Function SaveThroughHost(host As String, doc As String, nodePath As String(), fileName As String, ParamArray answers() As String) As ModalDialogs
+        Using dialogs As New ModalDialogs(answers)
+            dialogs.OnForm = Sub(f)
+                                 Dim tree = CType(f.Controls.Find("tvfolder", True)(0), TreeView)
+                                 Dim node = tree.Nodes(0)
+                                 For Each caption In nodePath
+                                     node.Expand()
+                                     node = node.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = caption)
+                                 Next
+                                 tree.SelectedNode = node
+                                 If fileName IsNot Nothing Then f.Controls.Find("txtFileName", True)(0).Text = fileName
+                                 f.Controls.Find("txtFileDesc", True)(0).Text = "notes"
+                                 CType(f.Controls.Find("cmdSave", True)(0), Button).PerformClick()
+                             End Sub
+            OfficeHost.OfficeHost.Main(If(doc Is Nothing, {host}, {host, doc}))
+            Return dialogs
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub StartupPutsOneButtonRightAfterSaveAs()
+        repo = New Repository(running:=False)
+        Dim app = Connected("word")
+        Dim bar = FileBar(app)
+        Assert.Equal(Array.IndexOf(bar, "Save &As...") + 1, Array.IndexOf(bar, Button))
+        Dim custom As Array = New Object() {}
+        Dim again As New Connect()
+        again.OnConnection(app, ext_ConnectMode.ext_cm_AfterStartup, again, custom)
+        Assert.Single(FileBar(app), Button)
+    End Sub
+
+    <Fact>
+    Public Sub TheButtonNeedsOneHostKeyCarryingTheDescription()
+        repo = New Repository(running:=False)
+        For Each host In {"word", "PowerPoint"}
+            Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\" & host & "\Addins\Dheaddins.Connect", True).SetValue("Description", "NA")
+        Next
+        Assert.Contains(Button, FileBar(Connected("word")))
+        Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\excel\Addins\Dheaddins.Connect", True).SetValue("Description", "NA")
+        Assert.DoesNotContain(Button, FileBar(Connected("word")))
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Microsoft\Office\PowerPoint\Addins\Dheaddins.Connect")
+        Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\word\Addins\Dheaddins.Connect", True).SetValue("Description", "dhe addins")
+        Assert.DoesNotContain(Button, FileBar(Connected("word")))
+    End Sub
+
+    <Fact>
+    Public Sub ShutdownAndDisconnectionRemoveTheButtonButHostShutdownLeavesItToShutdown()
+        repo = New Repository(running:=False)
+        Dim custom As Array = New Object() {}
+        Dim app = OfficeApplication.Create("excel")
+        Dim addin As New Connect()
+        addin.OnConnection(app, ext_ConnectMode.ext_cm_AfterStartup, addin, custom)
+        addin.OnDisconnection(ext_DisconnectMode.ext_dm_HostShutdown, custom)
+        Assert.Contains(Button, FileBar(app))
+        addin.OnBeginShutdown(custom)
+        Assert.Equal(OfficeApplication.Create("excel").CommandBars("File").Controls.Captions(), FileBar(app))
+
+        addin.OnConnection(app, ext_ConnectMode.ext_cm_AfterStartup, addin, custom)
+        addin.OnDisconnection(ext_DisconnectMode.ext_dm_UserClosed, custom)
+        Assert.DoesNotContain(Button, FileBar(app))
+    End Sub
+
+    <Fact>
+    Public Sub ClickWithoutTheMainApplicationOrWithoutADocumentOnlyShowsTheMessage()
+        repo = New Repository(running:=False)
+        Dim dialogs = SaveThroughHost("word", Document("Report.doc", "report"), {}, Nothing)
+        Assert.Equal({"Docsvault Home Edition: You cannot save file to Docsvault Repository while Docsvault Home Edition is not running"}, dialogs.Seen)
+        repo.Dispose()
+        repo = New Repository()
+        dialogs = SaveThroughHost("powerpoint", Nothing, {}, Nothing)
+        Assert.Equal("Docsvault did not find any open file to save", dialogs.Seen.Single().Split({": "}, 2, StringSplitOptions.None)(1))
+    End Sub
+
+    <Fact>
+    Public Sub SavesTheDocumentIntoADrawerWithItsRowAndTheRegistryName()
+        repo = New Repository()
+        Dim dialogs = SaveThroughHost("word", Document("Report.doc", "report body"), {"My Cabinet", "My Drawer"}, Nothing)
+        Assert.Empty(dialogs.Seen)
+        Dim row = repo.Rows("select * from container").Single()
+        Dim saved = Path.Combine(workFolder, "Report - FLE000000000001.doc")
+        Assert.Equal("report body", File.ReadAllText(saved))
+        Assert.Equal("FLE000000000001", row("fileid"))
+        Assert.Equal("FDR000000000001", row("folderid"))
+        Assert.Equal("Report.doc", row("filename"))
+        Assert.Equal("notes", row("filedesc"))
+        Assert.Equal(0S, CShort(row("filedeleteflg")))
+        Assert.Equal(New FileInfo(saved).Length, CLng(row("filesize")))
+        Assert.Equal(Format(Now, "dd-MMM-yyyy"), CStr(row("filedatecreated")).Substring(0, 11))
+        Assert.Equal("FLE000000000001/Report - FLE000000000001.doc", Registry.CurrentUser.OpenSubKey("Software\EDA").GetValue("Filename"))
+    End Sub
+
+    <Fact>
+    Public Sub ExcelFileWithoutExtensionIsSavedAsXlsIntoAFolderAndReplacedOnlyOnYes()
+        repo = New Repository()
+        repo.Execute("insert into folderstructure (folderid, folderheader, foldername, folderfooter, folderdeleteflg) values (@id, @header, @name, @footer, 0)",
+                     "FDR000000000002", "DRW000000000001", "Budgets", "FFI000000000002")
+        Dim book = Document("Budget", "numbers")
+        SaveThroughHost("excel", book, {"My Cabinet", "My Drawer", "Budgets"}, Nothing)
+        Dim first = repo.Rows("select * from container").Single()
+        Assert.Equal("Budget.xls", first("filename"))
+        Assert.Equal("FDR000000000002", first("folderid"))
+        Assert.True(File.Exists(Path.Combine(workFolder, "Budget - FLE000000000001.xls")))
+
+        Dim kept = SaveThroughHost("excel", book, {"My Cabinet", "My Drawer", "Budgets"}, Nothing, "No")
+        Assert.Contains("already contains a file name 'Budget.xls'", kept.Seen.Single())
+        Assert.Equal("FLE000000000001", repo.Rows("select * from container").Single()("fileid"))
+
+        SaveThroughHost("excel", book, {"My Cabinet", "My Drawer", "Budgets"}, Nothing, "Yes")
+        Assert.Equal("FLE000000000002", repo.Rows("select * from container").Single()("fileid"))
+    End Sub
+
+    <Fact>
+    Public Sub GetMaxNoNumbersFromTheHighestId()
+        repo = New Repository()
+        repo.Execute("insert into container (fileid) values (@id)", "FLE000000000041")
+        Dheaddins.Module1.openDBConnection()
+        Try
+            Assert.Equal("FLE000000000042", Dheaddins.Module1.GetMaxNo("fileid", "container", "FLE", 15))
+            Assert.Equal("FFI000000000001", Dheaddins.Module1.GetMaxNo("folderid", "container", "FFI", 15))
+            Assert.Equal("CAB00002", Dheaddins.Module1.GetMaxNo("cabinetid", "cabinet", "CAB", 8))
+        Finally
+            Dheaddins.Module1.conn.Close()
+        End Try
+    End Sub
+End Class
