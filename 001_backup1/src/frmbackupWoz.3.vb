@@ -1000,4 +1000,38 @@ Partial Public Class frmbackupWoz
 
 	End Sub
 #End Region 
+
+    ''' <summary>
+    ''' Creates or replaces the scheduled task that runs this program with /SCH under the account
+    ''' from frmgetuser, with one trigger from the schedule tab at dtstarttime: daily, weekly on the
+    ''' ticked days, monthly on the chosen day or once on the chosen date.
+    ''' </summary>
+    Private Sub SetScheduleedTask()
+        Dim tsk As Task = New ScheduledTasks().CreateTask(Title & " Backup")
+        Dim trg As Trigger
+        Select Case cmbschedule.SelectedIndex
+            Case 1
+                Dim days As DaysOfTheWeek
+                If chkmonday.Checked Then days = days Or DaysOfTheWeek.Monday
+                If chktuesday.Checked Then days = days Or DaysOfTheWeek.Tuesday
+                If chkwednesday.Checked Then days = days Or DaysOfTheWeek.Wednesday
+                If chkthursday.Checked Then days = days Or DaysOfTheWeek.Thursday
+                If chkfriday.Checked Then days = days Or DaysOfTheWeek.Friday
+                If chksaturday.Checked Then days = days Or DaysOfTheWeek.Saturday
+                If chksunday.Checked Then days = days Or DaysOfTheWeek.Sunday
+                trg = New WeeklyTrigger With {.Days = days}
+            Case 2
+                trg = New MonthlyTrigger With {.Day = CInt(cmbdayofmonth.Text)}
+            Case 3
+                trg = New RunOnceTrigger
+            Case Else
+                trg = New DailyTrigger
+        End Select
+        trg.StartTime = dtdatepick.Value.Date + dtstarttime.Value.TimeOfDay
+        tsk.ApplicationName = Application.ExecutablePath
+        tsk.Parameters = "/SCH"
+        tsk.SetAccountInformation(usrname, strusrpassword)
+        tsk.Triggers.Add(trg)
+        tsk.Save()
+    End Sub
 End Class

@@ -226,6 +226,7 @@ Partial Public Class frmbackupWoz
                     If btemp = False Then btemp = chkthursday.Checked
                     If btemp = False Then btemp = chkfriday.Checked
                     If btemp = False Then btemp = chksaturday.Checked
+                    If btemp = False Then btemp = chksunday.Checked
                     If btemp = False Then
                         MessageBox.Show("Please select a day of week to schedule backup", Title, MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Exit Function

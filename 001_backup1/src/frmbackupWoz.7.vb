@@ -60,7 +60,7 @@ Partial Public Class frmbackupWoz
             Dim drives As String()
             Dim dname As String
             sldrv = Path.GetTempPath.Substring(0, 2)
-            filelen = FileLen(DBPath & "\DV Docs\docsdb.fdb")
+            filelen = Microsoft.VisualBasic.FileLen(DBPath & "\DV Docs\docsdb.fdb")
             drives = IO.Directory.GetLogicalDrives
             disk = New System.Management.ManagementObject("win32_logicaldisk.deviceid='" & sldrv & "'")
             disk.Get()

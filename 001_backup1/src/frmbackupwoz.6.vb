@@ -645,7 +645,7 @@ Partial Public Class frmbackupWoz
                     CmdCancel.Text = "&Close"
                     PicStatusImage.Visible = False
                     lblmessage.Text = "Burning completed successfully"
-                    CleanDirectory(TmpDir())
+                    CleanDirectory(TmpDir)
                 End If
             End If
 

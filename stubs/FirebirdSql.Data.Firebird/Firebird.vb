@@ -162,6 +162,12 @@ Namespace FirebirdSql.Data.Firebird
             End Get
         End Property
 
+        Public ReadOnly Property IsClosed As Boolean
+            Get
+                Return inner.IsClosed
+            End Get
+        End Property
+
         Public Sub Close()
             inner.Close()
         End Sub
