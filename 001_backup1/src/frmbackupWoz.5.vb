@@ -275,13 +275,13 @@ Partial Public Class frmbackupWoz
                     If read.IsClosed Then
                         MessageBox.Show("Database test failed Click OK to revert the database", Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Kill(DBPath & "\DV Docs\docsdb.fdb")
-                        Rename(DBPath & "\DV Docs\restorepoint.111", DBPath & "\DV Docs\docsdb.fdb")
+                        Rename(DBPath & "\DV Docs\Restorepoint.111", DBPath & "\DV Docs\docsdb.fdb")
                         CmdCancel.Text = "&Close"
                         CmdCancel.PerformClick()
                         Exit Function
                     End If
                     read.Close()
-                    Kill(DBPath & "\DV Docs\restorepoint.111")
+                    Kill(DBPath & "\DV Docs\Restorepoint.111")
                     bComplete = True
                 End If
             End If
@@ -347,7 +347,7 @@ Partial Public Class frmbackupWoz
             Dim splitsize As Integer = CInt(fDetails(3))
             ' Progress bar maximum is split size times part count. For example, 3 parts of 650
             ' gives 1950.
-            IntPgbarMax = splitsize * nosofParts
+            IntPgbarMax = CLng(splitsize) * nosofParts
             Dim BackupName As String
             Dim i As Integer
             Dim ername As String

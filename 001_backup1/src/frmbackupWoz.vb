@@ -175,7 +175,7 @@ Partial Public Class frmbackupWoz
     Private strusrpassword As String
     Private SCHEDULED As Boolean = False
     Private strBackupFilePG As String = String.Empty
-    Private IntPgbarMax As Integer
+    Private IntPgbarMax As Long
     Private TotalFilestoBurn As Integer
     Private DiskCount As Integer
     Private FilesBurnedonDisk As Integer

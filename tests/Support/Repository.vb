@@ -8,6 +8,8 @@ Public Class Repository
     Implements IDisposable
 
     Public ReadOnly Apppath As String = Path.Combine(Path.GetTempPath(), "repo" & Guid.NewGuid().ToString("N"))
+    ''' <summary>The database that Rows and Execute use: "db" or "DV Docs".</summary>
+    Public Database As String = "db"
     Private dhe As Process
 
     Public Sub New(Optional running As Boolean = True)
@@ -19,10 +21,10 @@ Public Class Repository
         End If
     End Sub
 
-    ''' <summary>The rows of a query on one of the databases ("db" or "DV Docs"), each as name -> value.</summary>
-    Public Function Rows(sql As String, Optional folder As String = "db") As List(Of Dictionary(Of String, Object))
+    ''' <summary>The rows of a query, each as name -> value.</summary>
+    Public Function Rows(sql As String) As List(Of Dictionary(Of String, Object))
         Dim result As New List(Of Dictionary(Of String, Object))
-        Using conn As New FbConnection(DheSetup.DheSetup.ConnectionString(Path.Combine(Apppath, folder, "docsdb.fdb")))
+        Using conn As New FbConnection(DheSetup.DheSetup.ConnectionString(Path.Combine(Apppath, Database, "docsdb.fdb")))
             conn.Open()
             Using r = New FbCommand(sql, conn).ExecuteReader()
                 While r.Read()
@@ -35,7 +37,7 @@ Public Class Repository
 
     ''' <summary>Runs a statement with its @parameters taken in order from values.</summary>
     Public Sub Execute(sql As String, ParamArray values() As Object)
-        Using conn As New FbConnection(DheSetup.DheSetup.ConnectionString(Path.Combine(Apppath, "db", "docsdb.fdb")))
+        Using conn As New FbConnection(DheSetup.DheSetup.ConnectionString(Path.Combine(Apppath, Database, "docsdb.fdb")))
             conn.Open()
             Dim cmd As New FbCommand(sql, conn)
             Dim names = Text.RegularExpressions.Regex.Matches(sql, "@\w+")
