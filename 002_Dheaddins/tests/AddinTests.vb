@@ -41,13 +41,7 @@ Public Class AddinTests
     Private Function SaveThroughHost(host As String, doc As String, nodePath As String(), fileName As String, ParamArray answers() As String) As ModalDialogs
         Using dialogs As New ModalDialogs(answers)
             dialogs.OnForm = Sub(f)
-                                 Dim tree = CType(f.Controls.Find("tvfolder", True)(0), TreeView)
-                                 Dim node = tree.Nodes(0)
-                                 For Each caption In nodePath
-                                     node.Expand()
-                                     node = node.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = caption)
-                                 Next
-                                 tree.SelectedNode = node
+                                 ModalDialogs.SelectNode(f, nodePath)
                                  If fileName IsNot Nothing Then f.Controls.Find("txtFileName", True)(0).Text = fileName
                                  f.Controls.Find("txtFileDesc", True)(0).Text = "notes"
                                  CType(f.Controls.Find("cmdSave", True)(0), Button).PerformClick()

@@ -30,13 +30,7 @@ Public Class ImporterTests
     Private Function Import(nodePath As String(), args As String(), ParamArray answers() As String) As ModalDialogs
         Using dialogs As New ModalDialogs(answers)
             dialogs.OnForm = Sub(f)
-                                 Dim tree = CType(f.Controls.Find("tvfolder", True)(0), TreeView)
-                                 Dim node = tree.Nodes(0)
-                                 For Each caption In nodePath
-                                     node.Expand()
-                                     node = node.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = caption)
-                                 Next
-                                 tree.SelectedNode = node
+                                 ModalDialogs.SelectNode(f, nodePath)
                                  CType(f.Controls.Find("cmdSave", True)(0), Button).PerformClick()
                              End Sub
             StartupModule.Main(args)

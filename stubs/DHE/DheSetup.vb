@@ -55,7 +55,8 @@ Public Module DheSetup
         End Using
     End Sub
 
-    Private Sub Run(conn As FbConnection, sql As String, ParamArray values() As Object)
+    ''' <summary>Runs a statement with its @parameters taken in order from values.</summary>
+    Public Sub Run(conn As FbConnection, sql As String, ParamArray values() As Object)
         Using cmd As New FbCommand(sql, conn)
             Dim names = System.Text.RegularExpressions.Regex.Matches(sql, "@\w+")
             For i = 0 To values.Length - 1

@@ -60,6 +60,12 @@ Namespace FirebirdSql.Data.Firebird.Services
 
         Protected MustOverride Sub Run()
 
+        Protected Sub AddFiles(target As FbServices.FbBackupFileCollection)
+            For Each f In BackupFiles
+                target.Add(f.ToClient())
+            Next
+        End Sub
+
         ''' <summary>The same flags by name in the client's enumeration.</summary>
         Protected Shared Function ClientFlags(Of T)(flags As [Enum]) As T
             Return CType([Enum].Parse(GetType(T), flags.ToString()), T)
@@ -82,9 +88,7 @@ Namespace FirebirdSql.Data.Firebird.Services
 
         Protected Overrides Sub Run()
             Dim svc As New FbServices.FbBackup(ConnectionString) With {.Verbose = Verbose, .Options = ClientFlags(Of FbServices.FbBackupFlags)(Options)}
-            For Each f In BackupFiles
-                svc.BackupFiles.Add(f.ToClient())
-            Next
+            AddFiles(svc.BackupFiles)
             svc.Execute()
         End Sub
     End Class
@@ -97,9 +101,7 @@ Namespace FirebirdSql.Data.Firebird.Services
 
         Protected Overrides Sub Run()
             Dim svc As New FbServices.FbRestore(ConnectionString) With {.Verbose = Verbose, .PageSize = PageSize, .Options = ClientFlags(Of FbServices.FbRestoreFlags)(Options)}
-            For Each f In BackupFiles
-                svc.BackupFiles.Add(f.ToClient())
-            Next
+            AddFiles(svc.BackupFiles)
             svc.Execute()
         End Sub
     End Class

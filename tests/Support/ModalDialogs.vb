@@ -42,4 +42,15 @@ Public Class ModalDialogs
     Public Sub Dispose() Implements IDisposable.Dispose
         timer.Dispose()
     End Sub
+
+    ''' <summary>In a form's repository tree (tvfolder), expands down the given node texts and selects the last.</summary>
+    Public Shared Sub SelectNode(f As Form, nodePath As String())
+        Dim tree = CType(f.Controls.Find("tvfolder", True)(0), TreeView)
+        Dim node = tree.Nodes(0)
+        For Each caption In nodePath
+            node.Expand()
+            node = node.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = caption)
+        Next
+        tree.SelectedNode = node
+    End Sub
 End Class

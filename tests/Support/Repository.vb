@@ -39,12 +39,7 @@ Public Class Repository
     Public Sub Execute(sql As String, ParamArray values() As Object)
         Using conn As New FbConnection(DheSetup.DheSetup.ConnectionString(Path.Combine(Apppath, Database, "docsdb.fdb")))
             conn.Open()
-            Dim cmd As New FbCommand(sql, conn)
-            Dim names = Text.RegularExpressions.Regex.Matches(sql, "@\w+")
-            For i = 0 To values.Length - 1
-                cmd.Parameters.AddWithValue(names(i).Value, values(i))
-            Next
-            cmd.ExecuteNonQuery()
+            DheSetup.DheSetup.Run(conn, sql, values)
         End Using
     End Sub
 
