@@ -209,8 +209,8 @@ Partial Public Class frmbackupWoz
 
 
     ''' <summary>
-    ''' Returns True only when the schedule is complete. Index 1 (weekly) needs one of Monday to
-    ''' Saturday ticked; the checks stop at the first ticked day. Index 2 (monthly) needs a day of
+    ''' Returns True only when the schedule is complete. Index 1 (weekly) needs one of the days
+    ''' of the week ticked; the checks stop at the first ticked day. Index 2 (monthly) needs a day of
     ''' the month. Any other index needs nothing more. An exception gives False.
     ''' </summary>
     Private Function checkSchDATA() As Boolean
