@@ -56,6 +56,7 @@ Public Class frmAddins
                 txtFileName.Text = Trim(ofi.Name)
                 bolcheckextention = True
             Else
+                bolcheckextention = False
                 ' Only the last extension is removed, so "Report.v2.docx" becomes "Report.v2".
                 txtFileName.Text = Trim(ofi.Name.Substring(0, ofi.Name.LastIndexOf(".")))
             End If
