@@ -197,16 +197,29 @@ Public Class WizardTests
     End Sub
 
     <Fact>
-    Public Sub CloseResetsTheMainAppFlagAndClosingRemovesBackupLeftovers()
+    Public Sub CloseStartsTheMainApplicationAgainAndClosingRemovesBackupLeftovers()
         Registry.CurrentUser.OpenSubKey("Software\IXTETOR", True).SetValue("MainAPP", "1")
         Dim leftovers = {"old.gbk", "old.DHE", "keep.dhe"}.Select(Function(n) Path.Combine(Application.StartupPath, n)).ToArray()
         For Each f In leftovers
             File.WriteAllText(f, "")
         Next
+        ' The program's folder here is the test runner's: it gets the dhe.exe that the build puts beside backup1.exe.
+        Dim dhe = Path.Combine(Application.StartupPath, "dhe.exe")
+        Process.Start("ln", String.Format("-sf ""{0}"" ""{1}""", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "dhe.exe"), dhe)).WaitForExit()
+        Dim before = Process.GetProcessesByName("DHE").Select(Function(p) p.Id).ToList()
         RunWizard({}, Sub(w) w.CmdCancel.PerformClick())
         Assert.Equal("0", CStr(Registry.CurrentUser.OpenSubKey("Software\IXTETOR").GetValue("MainAPP")))
         Assert.Equal({False, False, True}, leftovers.Select(Function(f) File.Exists(f)))
         File.Delete(leftovers(2))
+        Dim started As Process = Nothing
+        For i = 1 To 100
+            started = Process.GetProcessesByName("DHE").FirstOrDefault(Function(p) Not before.Contains(p.Id))
+            If started IsNot Nothing Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        File.Delete(dhe)
+        Assert.NotNull(started)
+        started.Kill()
     End Sub
 
     <Fact>

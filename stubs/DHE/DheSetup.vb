@@ -2,28 +2,36 @@
 ' machine what it would have set up for the parts. The registry keys, the repository databases
 ' db/docsdb.fdb and "DV Docs/docsdb.fdb" under Apppath made from schema/docsdb.sql with one cabinet
 ' and one drawer (a database that is there already is kept), and intl/fbintl.dll (a blank
-' placeholder). Usage: DheSetup.exe <Apppath> <schema file>
+' placeholder). Registry values set already are kept, but Apppath: the folder set up. Prints it.
+' Usage: DheSetup.exe <Apppath, or "" for the registry's Apppath, else ~/DHE> <schema file>
 Imports FirebirdSql.Data.FirebirdClient
 
 Public Module DheSetup
 
     Public Sub Main(args() As String)
-        Setup(Path.GetFullPath(args(0)), args(1))
-        Console.WriteLine("DHE set up in " & Path.GetFullPath(args(0)))
+        Dim apppath = If(args(0) <> "", args(0), If(Registry.GetValue("HKEY_CURRENT_USER\Software\IXTETOR", "Apppath", Nothing),
+            Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "DHE")))
+        Setup(Path.GetFullPath(apppath), args(1))
+        Console.WriteLine(Path.GetFullPath(apppath))
+    End Sub
+
+    ''' <summary>Writes a first value where the key has none.</summary>
+    Private Sub SetFirst(k As RegistryKey, name As String, value As Object)
+        If k.GetValue(name) Is Nothing Then k.SetValue(name, value)
     End Sub
 
     Public Sub Setup(apppath As String, schemaFile As String)
         Using k = Registry.CurrentUser.CreateSubKey("Software\IXTETOR")
             k.SetValue("Apppath", apppath)
-            k.SetValue("BackupLocation", "")
-            k.SetValue("RestoreLocation", "")
-            k.SetValue("MainAPP", "0")
+            SetFirst(k, "BackupLocation", "")
+            SetFirst(k, "RestoreLocation", "")
+            SetFirst(k, "MainAPP", "0")
         End Using
         Registry.CurrentUser.CreateSubKey("Software\EDA").SetValue("Apppath", apppath)
         For Each host In {"word", "excel", "PowerPoint"}
             Using k = Registry.CurrentUser.CreateSubKey("Software\Microsoft\Office\" & host & "\Addins\Dheaddins.Connect")
-                k.SetValue("Description", "dhe addins")
-                k.SetValue("LoadBehavior", 3)
+                SetFirst(k, "Description", "dhe addins")
+                SetFirst(k, "LoadBehavior", 3)
             End Using
         Next
         For Each folder In {"db", "DV Docs"}

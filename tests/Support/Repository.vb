@@ -14,6 +14,10 @@ Public Class Repository
 
     Public Sub New(Optional running As Boolean = True)
         Dim schema = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "schema", "docsdb.sql")
+        ' A new user's registry, since the stand-in keeps the values that it finds.
+        For Each key In {"Software\IXTETOR", "Software\EDA", "Software\Microsoft\Office"}
+            Registry.CurrentUser.DeleteSubKeyTree(key, False)
+        Next
         DheSetup.DheSetup.Setup(Apppath, schema)
         If running Then
             File.Copy("/bin/sleep", Path.Combine(Apppath, "DHE"))
