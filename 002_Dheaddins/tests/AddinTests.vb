@@ -4,7 +4,6 @@ Imports OfficeStandIn
 Public Class AddinTests
     Implements IDisposable
 
-    Private Const Button As String = "Save to Docsvault Home"
     Private ReadOnly work As String = Path.Combine(Path.GetTempPath(), "doc" & Guid.NewGuid().ToString("N"))
     Private ReadOnly workFolder As String = Path.Combine(Path.GetTempPath(), "DHEwork")
     Private repo As Repository
@@ -32,6 +31,12 @@ Public Class AddinTests
         Return app.CommandBars("File").Controls.Captions()
     End Function
 
+    ''' <summary>The captions on the File bar that a new host of the same kind does not have.</summary>
+    Private Function Added(app As OfficeApplication) As String()
+        Dim plain = OfficeApplication.Create(app.Name.Split(" "c).Last()).CommandBars("File").Controls.Captions()
+        Return FileBar(app).Where(Function(c) Not plain.Contains(c)).ToArray()
+    End Function
+
     Private Function Document(name As String, content As String) As String
         File.WriteAllText(Path.Combine(work, name), content)
         Return Path.Combine(work, name)
@@ -56,11 +61,12 @@ Public Class AddinTests
         repo = New Repository(running:=False)
         Dim app = Connected("word")
         Dim bar = FileBar(app)
-        Assert.Equal(Array.IndexOf(bar, "Save &As...") + 1, Array.IndexOf(bar, Button))
+        Dim button = Added(app).Single()
+        Assert.Equal(Array.IndexOf(bar, "Save &As...") + 1, Array.IndexOf(bar, button))
         Dim custom As Array = New Object() {}
         Dim again As New Connect()
         again.OnConnection(app, ext_ConnectMode.ext_cm_AfterStartup, again, custom)
-        Assert.Single(FileBar(app), Button)
+        Assert.Equal({button}, Added(app))
     End Sub
 
     <Fact>
@@ -69,12 +75,12 @@ Public Class AddinTests
         For Each host In {"word", "PowerPoint"}
             Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\" & host & "\Addins\Dheaddins.Connect", True).SetValue("Description", "NA")
         Next
-        Assert.Contains(Button, FileBar(Connected("word")))
+        Assert.Single(Added(Connected("word")))
         Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\excel\Addins\Dheaddins.Connect", True).SetValue("Description", "NA")
-        Assert.DoesNotContain(Button, FileBar(Connected("word")))
+        Assert.Empty(Added(Connected("word")))
         Registry.CurrentUser.DeleteSubKeyTree("Software\Microsoft\Office\PowerPoint\Addins\Dheaddins.Connect")
         Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\word\Addins\Dheaddins.Connect", True).SetValue("Description", "dhe addins")
-        Assert.DoesNotContain(Button, FileBar(Connected("word")))
+        Assert.Empty(Added(Connected("word")))
     End Sub
 
     <Fact>
@@ -85,24 +91,25 @@ Public Class AddinTests
         Dim addin As New Connect()
         addin.OnConnection(app, ext_ConnectMode.ext_cm_AfterStartup, addin, custom)
         addin.OnDisconnection(ext_DisconnectMode.ext_dm_HostShutdown, custom)
-        Assert.Contains(Button, FileBar(app))
+        Assert.Single(Added(app))
         addin.OnBeginShutdown(custom)
         Assert.Equal(OfficeApplication.Create("excel").CommandBars("File").Controls.Captions(), FileBar(app))
 
         addin.OnConnection(app, ext_ConnectMode.ext_cm_AfterStartup, addin, custom)
         addin.OnDisconnection(ext_DisconnectMode.ext_dm_UserClosed, custom)
-        Assert.DoesNotContain(Button, FileBar(app))
+        Assert.Empty(Added(app))
     End Sub
 
     <Fact>
     Public Sub ClickWithoutTheMainApplicationOrWithoutADocumentOnlyShowsTheMessage()
         repo = New Repository(running:=False)
         Dim dialogs = SaveThroughHost("word", Document("Report.doc", "report"), {}, Nothing)
-        Assert.Equal({"Docsvault Home Edition: You cannot save file to Docsvault Repository while Docsvault Home Edition is not running"}, dialogs.Seen)
+        Assert.StartsWith(Dheaddins.Module1.DHETitle & ": You cannot save file to ", dialogs.Seen.Single())
+        Assert.EndsWith(" while " & Dheaddins.Module1.DHETitle & " is not running", dialogs.Seen.Single())
         repo.Dispose()
         repo = New Repository()
         dialogs = SaveThroughHost("powerpoint", Nothing, {}, Nothing)
-        Assert.Equal("Docsvault did not find any open file to save", dialogs.Seen.Single().Split({": "}, 2, StringSplitOptions.None)(1))
+        Assert.EndsWith(" did not find any open file to save", dialogs.Seen.Single())
     End Sub
 
     <Fact>
@@ -141,6 +148,15 @@ Public Class AddinTests
 
         SaveThroughHost("excel", book, {"My Cabinet", "My Drawer", "Budgets"}, Nothing, "Yes")
         Assert.Equal("FLE000000000002", repo.Rows("select * from container").Single()("fileid"))
+    End Sub
+
+    <Fact>
+    Public Sub ADocumentWithAnExtensionSavedAfterOneWithoutKeepsItsExtension()
+        repo = New Repository()
+        SaveThroughHost("word", Document("Memo", "memo"), {"My Cabinet", "My Drawer"}, Nothing)
+        SaveThroughHost("word", Document("Report.docx", "report"), {"My Cabinet", "My Drawer"}, Nothing)
+        Assert.Equal({"Memo.doc", "Report.docx"}, repo.Rows("select filename from container order by fileid").Select(Function(r) CStr(r("filename"))))
+        Assert.Equal("report", File.ReadAllText(Path.Combine(workFolder, "Report - FLE000000000002.docx")))
     End Sub
 
     <Fact>

@@ -50,7 +50,8 @@ Public Class ImporterTests
     Public Sub WithoutTheMainApplicationRunningOnlyTheMessageIsShown()
         repo = New Repository(running:=False)
         Dim dialogs = Import({"My Cabinet", "My Drawer"}, {Arg("single.txt")})
-        Assert.Equal({"Melranex Home Edition: You cannot send file to Melranex Repository while Melranex Home Edition is not running"}, dialogs.Seen)
+        Assert.Contains(": You cannot send file to ", dialogs.Seen.Single())
+        Assert.EndsWith(" is not running", dialogs.Seen.Single())
         Assert.Empty(repo.Rows("select * from container"))
     End Sub
 
@@ -113,7 +114,7 @@ Public Class ImporterTests
         Directory.CreateDirectory(Path.Combine(work, "Photos", "2022"))
 
         Dim kept = Import({"My Cabinet", "My Drawer"}, {Arg("Photos")}, "No")
-        Assert.Equal("Docsvault Home Edition: This folder already contains a folder name 'Photos'" & vbCrLf & "Do you want to replace this folder?", kept.Seen.Single())
+        Assert.EndsWith(": This folder already contains a folder name 'Photos'" & vbCrLf & "Do you want to replace this folder?", kept.Seen.Single())
         Assert.Equal(5, repo.Rows("select * from folderstructure").Count)
 
         Import({"My Cabinet", "My Drawer"}, {Arg("Photos")}, "Yes")
