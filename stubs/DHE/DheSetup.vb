@@ -9,10 +9,10 @@ Imports FirebirdSql.Data.FirebirdClient
 Public Module DheSetup
 
     Public Sub Main(args() As String)
-        Dim apppath = If(args(0) <> "", args(0), If(Registry.GetValue("HKEY_CURRENT_USER\Software\IXTETOR", "Apppath", Nothing),
-            Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "DHE")))
-        Setup(Path.GetFullPath(apppath), args(1))
-        Console.WriteLine(Path.GetFullPath(apppath))
+        Dim apppath = Path.GetFullPath(If(args(0) <> "", args(0), If(Registry.GetValue("HKEY_CURRENT_USER\Software\IXTETOR", "Apppath", Nothing),
+            Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "DHE"))))
+        Setup(apppath, args(1))
+        Console.WriteLine(apppath)
     End Sub
 
     ''' <summary>Writes a first value where the key has none.</summary>
