@@ -34,10 +34,11 @@ Module ModBackup
                 ' as Nothing.
                 BitmapStream = CurAssm.GetManifestResourceStream("backup1." + ImageFileName(i))
                 If BitmapStream IsNot Nothing Then
-                    customImage(i) = image.FromStream(BitmapStream)
+                    ' A copy, so that the image does not need its stream once the stream is closed.
+                    customImage(i) = New Bitmap(image.FromStream(BitmapStream))
                 End If
             Next
-            BitmapStream.Close()
+            If BitmapStream IsNot Nothing Then BitmapStream.Close()
         Catch ex As Exception
             MessageBox.Show(ex.Message, "LoadImages")
         End Try

@@ -309,7 +309,7 @@ FirstDisk:
     ''' </summary>
     Private Function BackupForCD() As Boolean
         Dim i As Integer
-        Dim Bakfilelen As Integer
+        Dim Bakfilelen As Long
         Dim strFname As String
         Dim FBincr As Long		'Specifies  Incremental number for file generation purpose
         Dim BackupDirectory As String
@@ -395,11 +395,11 @@ FirstDisk:
 
         Finally
 
-            ' The part list is cleared after each run so the next backup does not append to the
-            ' old parts.
-            If fback.State = FirebirdSql.Data.Firebird.Services.FbServiceState.Open Then
+            ' The part list is cleared after each run, once the service has closed, so the next
+            ' backup does not append to the old parts.
+            If fback.State <> FirebirdSql.Data.Firebird.Services.FbServiceState.Open Then
 
-                fback.BackupFiles.Remove(fback.BackupFiles)
+                fback.BackupFiles.Clear()
 
             End If
 
@@ -493,9 +493,9 @@ FirstDisk:
 
 
         Finally
-            If fback.State = FirebirdSql.Data.Firebird.Services.FbServiceState.Open Then
+            If fback.State <> FirebirdSql.Data.Firebird.Services.FbServiceState.Open Then
 
-                fback.BackupFiles.Remove(fback.BackupFiles)
+                fback.BackupFiles.Clear()
 
             End If
             ' Runs on success and on failure alike, so the dialog always ends in a closable state.
@@ -530,7 +530,9 @@ FirstDisk:
 
                     Else 'not erasable
 
-                        If MagicCD.FreeBlocksOnDisc = 0 Then
+                        ' A write-once disc with free blocks is burned; a full one is ejected.
+                        If MagicCD.FreeBlocksOnDisc <> 0 Then
+                            StartCdburning()
                             Exit Do
                         End If
                         MagicCD.EjectMedium()

@@ -43,6 +43,7 @@ Partial Public Class frmbackupWoz
                                 fDetails(1) = fstr.ReadLine
                                 fDetails(2) = fstr.ReadLine
                                 fDetails(3) = fstr.ReadLine
+                                fstr.Close()
                                 lblfiledescription1.Text = "Restore Type: " & IIf(fDetails(0) = "1", "Single file restore", "Multiple file restore")
                                 lblfilename1.Text = "     File Name:  " & fDetails(1)
                                 lbldatetime1.Text = "Backup Date:  " & fDetails(2)
@@ -287,6 +288,8 @@ Partial Public Class frmbackupWoz
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message, "CreatesafePoint", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            ' A restored database that cannot be queried is replaced by the safety copy.
+            If BRemoveSafepoint Then RevertSafePoint()
             Exit Function
         Finally
             cmd.Dispose()
@@ -298,8 +301,8 @@ Partial Public Class frmbackupWoz
 
     ''' <summary>
     ''' This line order is the DVbakconf.dvf format that the restore code reads back: part count,
-    ''' first file name, backup date, split size, backup size. Any error is swallowed, which can
-    ''' leave no config file or a partial one.
+    ''' first file name, backup date, split size, backup size. An error is shown, and the backup
+    ''' reported as failed.
     ''' </summary>
     Private Sub Writeconfig(ByVal fname As String, ByVal strNoofParts As Int32, ByVal splitsize As Long, ByVal TargetLocation As String, ByVal backupsize As Long)
         Try
@@ -313,8 +316,21 @@ Partial Public Class frmbackupWoz
             writer.Close()
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Writeconfig")
+            lblmessage.Text = "Backup failed due to errors "
             Exit Sub
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Puts the safety copy Restorepoint.111, when there is one, back as docsdb.fdb after a failed
+    ''' restore.
+    ''' </summary>
+    Private Sub RevertSafePoint()
+        conn.Close()
+        If File.Exists(DBPath & "\DV Docs\Restorepoint.111") = False Then Exit Sub
+        If File.Exists(DBPath & "\DV Docs\docsdb.fdb") Then Kill(DBPath & "\DV Docs\docsdb.fdb")
+        Rename(DBPath & "\DV Docs\Restorepoint.111", DBPath & "\DV Docs\docsdb.fdb")
     End Sub
 
     Private Sub RestoreBackup()
@@ -327,8 +343,8 @@ Partial Public Class frmbackupWoz
             CmdCancel.Text = "&Cancel"
 
             lblmessage.Text = "Preparing data for restore"
-            ' The safety copy is taken before the config file is read, so a bad config still
-            ' leaves the database moved aside.
+            ' The safety copy is taken before the config file is read; on a bad config the Catch
+            ' puts it back.
             CreateSafePoint(False)
 
             Dim fstr As StreamReader
@@ -338,6 +354,7 @@ Partial Public Class frmbackupWoz
             fDetails(1) = fstr.ReadLine
             fDetails(2) = fstr.ReadLine
             fDetails(3) = fstr.ReadLine
+            fstr.Close()
 
             lblfiledescription.Text = IIf(fDetails(0) = "1", "Restoring from Single file", "Restoring from multiple files")
             lblfilename.Text = fDetails(1)
@@ -384,11 +401,11 @@ Partial Public Class frmbackupWoz
 
             lblmessage.Text = "Restore completed successfully"
 
-            createsafePoint(True)
+            If createsafePoint(True) = False Then lblmessage.Text = "Restore failed due to errors "
         Catch ex As Exception
             ' Err.Number 5 is taken as a user abort; every other error is reported as a failure.
-            ' On either path CreateSafePoint(True) is not reached, so Restorepoint.111 stays on
-            ' disk.
+            ' On either path the safety copy Restorepoint.111 is put back as the database.
+            RevertSafePoint()
             Select Case Err.Number
                 Case 5
                     MessageBox.Show("Backup aborted by user", Title, MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -459,6 +476,7 @@ Partial Public Class frmbackupWoz
 
             If File.Exists(lstr & "DVbakconf.dvf") = False Then
                 MessageBox.Show("Please insert the first disk in the backup set", Title, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                RevertSafePoint()
                 Exit Sub
             End If
 
@@ -524,9 +542,10 @@ Partial Public Class frmbackupWoz
 
 
             lblmessage.Text = "Restore completed successfully"
-            createsafePoint(True)
+            If createsafePoint(True) = False Then lblmessage.Text = "Restore failed due to errors "
             Exit Sub
         Catch ex As Exception
+            RevertSafePoint()
             Select Case Err.Number
                 Case 5
                     MessageBox.Show("Restore aborted by user", Title, MessageBoxButtons.OK, MessageBoxIcon.Warning)

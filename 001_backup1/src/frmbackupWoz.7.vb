@@ -186,7 +186,7 @@ Partial Public Class frmbackupWoz
                     disk.Get()
                     dname = disk("DriveType").ToString
                     If CDbl(dname) = 3 Then
-                        If StrComp(dbdrive, sldrv) = 0 Then
+                        If StrComp(dbdrive, drives(x).Substring(0, 2)) = 0 Then
                             Dim freespace As ULong = disk("FreeSpace")
                             If CLng(freespace.ToString) > 2 * dbdirectory Then
                                 TmpDir = drives(x).Substring(0, 2) & "\" & Rnd()

@@ -270,6 +270,7 @@ Partial Public Class frmbackupWoz
                     info(1) = inpFileReader.ReadLine()
                     info(2) = inpFileReader.ReadLine()
                     info(3) = inpFileReader.ReadLine()
+                    inpFileReader.Close()
                     lblfiledescription1.Text = "Restore Type: " & _
                                                             IIf(info(0) = "1", _
                                                             "Single file restore", _
@@ -515,6 +516,7 @@ Partial Public Class frmbackupWoz
             info(1) = inpFileReader.ReadLine()
             info(2) = inpFileReader.ReadLine()
             info(3) = inpFileReader.ReadLine()
+            inpFileReader.Close()
             lblfiledescription.Text = "Restore Type:  " & _
                                                              IIf(info(0) = "1", _
                                                              "Single file restore", _

@@ -239,8 +239,11 @@ Public Class WizardTests
         Dim devices As String() = Nothing
         Dim message As String = Nothing
         Dim parts As String() = Nothing
+        Dim name As String = Nothing
+        Dim before = Directory.GetDirectories(Path.GetTempPath())
         RunWizard({}, Sub(w)
                           w.cmdNext.PerformClick()
+                          name = w.txtFilename.Text
                           devices = w.CmbDevicelist.Items.Cast(Of String)().ToArray()
                           w.OptCDDVD.Checked = True
                           w.cmdsplitCD.SelectedIndex = 0
@@ -254,10 +257,11 @@ Public Class WizardTests
                       End Sub)
         Assert.Equal({"/ [CD/DVD writer /]"}, devices)
         Assert.Equal("Hardware Error :  100", message)
-        Assert.Single(parts)
-        Assert.True(File.Exists(parts(0)))
-        Assert.True(File.Exists(Path.Combine(Path.GetDirectoryName(parts(0).Replace("\", "/")), "DVbakconf.dvf")))
-        Directory.Delete(Path.GetDirectoryName(parts(0).Replace("\", "/")), True)
+        ' The part list is cleared once the backup has run, so that a later backup starts afresh.
+        Assert.Empty(parts)
+        Dim prepared = Directory.GetDirectories(Path.GetTempPath()).Except(before).Single(Function(d) File.Exists(Path.Combine(d, "DVbakconf.dvf")))
+        Assert.True(File.Exists(Path.Combine(prepared, name & ".gbk")))
+        Directory.Delete(prepared, True)
     End Sub
 
     <Fact>
@@ -286,7 +290,7 @@ Public Class WizardTests
     End Sub
 
     <Fact>
-    Public Sub RestoreNamesTheLaterPartsAfterTheFirstAndKeepsTheSafetyCopyOnFailure()
+    Public Sub RestoreNamesTheLaterPartsAfterTheFirstAndPutsTheSafetyCopyBackOnFailure()
         Dim point = Path.Combine(work, "Parts")
         Directory.CreateDirectory(point)
         File.WriteAllLines(Path.Combine(point, "DVbakconf.dvf"), {"3", "Set.gbk", "", "1073741824", "1000"})
@@ -300,6 +304,30 @@ Public Class WizardTests
                                     End Sub)
         Assert.Equal({"Set.gbk", "Set1.gbk", "Set2.gbk"}.Select(Function(n) point & "\" & n), parts)
         Assert.Single(dialogs.Seen)
-        Assert.True(File.Exists(Path.Combine(repo.Apppath, "DV Docs", "Restorepoint.111")))
+        Assert.False(File.Exists(Path.Combine(repo.Apppath, "DV Docs", "Restorepoint.111")))
+        Assert.Equal({"My Cabinet"}, Cabinets())
+    End Sub
+
+    <Fact>
+    Public Sub ARestoredDatabaseThatFailsItsTestQueryIsReplacedByTheSafetyCopy()
+        repo.Execute("drop table cabinet")
+        RunWizard({}, Sub(w)
+                          ToScheduleTab(w, "Broken")
+                          w.optbackupnow.Checked = True
+                          NextAndWait(w)
+                      End Sub)
+        repo.Execute("insert into drawer (drawerid, drawername) values (@id, @name)", "DRW000000000002", "Kept")
+        Dim message As String = Nothing
+        Dim dialogs = RunWizard({}, Sub(w)
+                                        w.optRestore.Checked = True
+                                        w.cmdNext.PerformClick()
+                                        w.txtrestorepath.Text = Path.Combine(work, "Broken")
+                                        NextAndWait(w)
+                                        message = w.lblmessage.Text
+                                    End Sub)
+        Assert.Equal("CreatesafePoint", dialogs.Seen.Single().Split(":"c)(0))
+        Assert.Equal("Restore failed due to errors ", message)
+        Assert.Contains("Kept", repo.Rows("select drawername from drawer").Select(Function(r) CStr(r("drawername"))))
+        Assert.False(File.Exists(Path.Combine(repo.Apppath, "DV Docs", "Restorepoint.111")))
     End Sub
 End Class

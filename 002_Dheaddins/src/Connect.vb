@@ -76,8 +76,8 @@ Public Class Connect
     'to run.
     '---------------------------------------------------------------------------
     Sub OnStartupComplete(ByRef custom As System.Array) Implements Extensibility.IDTExtensibility2.OnStartupComplete
-        ' OpenSubKey returns Nothing when a key is missing, so if any of the three hosts lacks
-        ' its key, GetValue throws and no button is added.
+        ' OpenSubKey returns Nothing when a key is missing; that host's description then reads
+        ' as "".
         Try
             'Get a Reference to the File menu.
             oStandardBar = oHostApp.CommandBars.Item("File")
@@ -104,11 +104,11 @@ Public Class Connect
 
             ' A missing "Description" value reads as "Nothing", which never equals "dhe
             ' addins".
-            Dim AppN1 As String = CStr(Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\word\Addins\Dheaddins.Connect").GetValue("Description", "Nothing"))
+            Dim AppN1 As String = CStr(Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\word\Addins\Dheaddins.Connect")?.GetValue("Description", "Nothing"))
 
-            Dim AppN2 As String = CStr(Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\excel\Addins\Dheaddins.Connect").GetValue("Description", "Nothing"))
+            Dim AppN2 As String = CStr(Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\excel\Addins\Dheaddins.Connect")?.GetValue("Description", "Nothing"))
 
-            Dim AppN3 As String = CStr(Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\PowerPoint\Addins\Dheaddins.Connect").GetValue("Description", "Nothing"))
+            Dim AppN3 As String = CStr(Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\PowerPoint\Addins\Dheaddins.Connect")?.GetValue("Description", "Nothing"))
 
             ' The button is added when any one of the three hosts carries the expected
             ' description, not only the current host.
@@ -141,7 +141,7 @@ Public Class Connect
                     'The OnAction property names the COM Add-in that runs when the button 
                     'is clicked.
                     '---------------------------------------------------------------------------
-                    .OnAction = "!<" & "MyCOMAddin.Connect" & ">"
+                    .OnAction = "!<" & "Dheaddins.Connect" & ">"
 
 
                     '---------------------------------------------------------------------------
@@ -227,6 +227,8 @@ Public Class Connect
                 MsgBox("You cannot save file to Docsvault Repository while Docsvault Home Edition is not running", MsgBoxStyle.Information, DHETitle)
             End If
         Catch ex As Exception
+        Finally
+            addInsFrm.Dispose()
         End Try
     End Sub
 

@@ -18,13 +18,14 @@ Module Module1
     Public oHostApp As Object
     Public Declare Function SendMessage Lib "USER32" Alias "SendMessageA" (ByVal hWnd As IntPtr, ByVal Msg As IntPtr, ByVal wParam As Integer, ByVal lParam As Integer) As Long
     Private Const VBNET_WINDOWTITLE_SERVER As String = "VBNET-MessageServer"
+    Private Declare Function RegisterWindowMessage Lib "user32" Alias "RegisterWindowMessageA" (ByVal lpString As String) As IntPtr
     Private Declare Function FindWindow Lib "user32" Alias "FindWindowA" (<Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpClassName As String, ByVal lpWindowName As String) As IntPtr
     Private hwndTarget As IntPtr = IntPtr.Zero
     Private MessageId As System.IntPtr = IntPtr.Zero
     Private memPointer As System.IntPtr = IntPtr.Zero
     Public bolcheckextention As Boolean
 
-    Public Function openDBConnection()
+    Public Function openDBConnection(Optional ByVal retry As Boolean = True)
 
         Dim myreg As Microsoft.Win32.Registry
 
@@ -50,11 +51,13 @@ Module Module1
             End If
             conn.Open()
         Catch ex As Exception
-            ' Only error 5 signals the main window with 1 and retries the open; other errors just
-            ' leave the function.
-            If Err.Number = 5 Then
+            ' Error 5 signals the main window with 1 and retries the open once; any other error, or
+            ' a second failure, is shown.
+            If Err.Number = 5 And retry Then
                 SendMessageTomainform(1)
-                openDBConnection()
+                openDBConnection(False)
+            Else
+                MsgBox(ex.Message, MsgBoxStyle.Critical, DHETitle)
             End If
             Exit Function
         End Try
@@ -71,6 +74,7 @@ Module Module1
             ' FindWindow returns zero when no window has the server title, and then no message is
             ' sent.
             If Not hwndTarget.Equals(IntPtr.Zero) Then
+                MessageId = RegisterWindowMessage(VBNET_WINDOWTITLE_SERVER)
                 SendMessage(hwndTarget, MessageId, 2, num)
 
             End If

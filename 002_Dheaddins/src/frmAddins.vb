@@ -62,6 +62,7 @@ Public Class frmAddins
             End If
 
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, DHETitle)
         End Try
     End Sub
 
@@ -81,6 +82,7 @@ Public Class frmAddins
                 parentNode.Nodes.Add(n)
                 n.Nodes.Add("*")
             End While
+            dt.Close()
             dt = Nothing
         Catch ex As Exception
         End Try
@@ -106,6 +108,10 @@ Public Class frmAddins
                     cmd1.Parameters.Add(New FbParameter("@cabinetid", e.Node.Tag))
                     rd1 = cmd1.ExecuteReader
                 Catch ex As Exception
+                    ' The placeholder stays, so the next expand asks again.
+                    MsgBox(ex.Message, MsgBoxStyle.Critical, DHETitle)
+                    e.Cancel = True
+                    Exit Sub
                 End Try
 
                 If e.Node.Nodes(0).Text = "*" Then
@@ -302,6 +308,7 @@ Public Class frmAddins
             FbConnection.ClearAllPools()
             SendMessageTomainform(2)
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, DHETitle)
             conn.Close()
             FbConnection.ClearAllPools()
             SendMessageTomainform(2)
@@ -346,6 +353,7 @@ Public Class frmAddins
             End If
             Exit Sub
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, DHETitle)
         End Try
     End Sub
 

@@ -50,6 +50,8 @@ Public Class AddinTests
                                  If fileName IsNot Nothing Then f.Controls.Find("txtFileName", True)(0).Text = fileName
                                  f.Controls.Find("txtFileDesc", True)(0).Text = "notes"
                                  CType(f.Controls.Find("cmdSave", True)(0), Button).PerformClick()
+                                 ' A save that failed leaves the dialog open: the user closes it.
+                                 If f.DialogResult = DialogResult.None Then CType(f.Controls.Find("cmdClose", True)(0), Button).PerformClick()
                              End Sub
             OfficeHost.OfficeHost.Main(If(doc Is Nothing, {host}, {host, doc}))
             Return dialogs
@@ -80,7 +82,7 @@ Public Class AddinTests
         Assert.Empty(Added(Connected("word")))
         Registry.CurrentUser.DeleteSubKeyTree("Software\Microsoft\Office\PowerPoint\Addins\Dheaddins.Connect")
         Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\word\Addins\Dheaddins.Connect", True).SetValue("Description", "dhe addins")
-        Assert.Empty(Added(Connected("word")))
+        Assert.Single(Added(Connected("word")))
     End Sub
 
     <Fact>
@@ -157,6 +159,24 @@ Public Class AddinTests
         SaveThroughHost("word", Document("Report.docx", "report"), {"My Cabinet", "My Drawer"}, Nothing)
         Assert.Equal({"Memo.doc", "Report.docx"}, repo.Rows("select filename from container order by fileid").Select(Function(r) CStr(r("filename"))))
         Assert.Equal("report", File.ReadAllText(Path.Combine(workFolder, "Report - FLE000000000002.docx")))
+    End Sub
+
+    <Fact>
+    Public Sub ASaveThatFailsShowsItsErrorAndLeavesNoRow()
+        repo = New Repository()
+        Dim dialogs = SaveThroughHost("word", Document("Report.doc", "report"), {"My Cabinet", "My Drawer"}, New String("x"c, 240))
+        Assert.Equal(Dheaddins.Module1.DHETitle, dialogs.Seen.Single().Split(":"c)(0))
+        Assert.Empty(repo.Rows("select * from container"))
+    End Sub
+
+    <Fact>
+    Public Sub OpeningAMissingDatabaseRetriesOnceAndShowsTheError()
+        repo = New Repository(running:=False)
+        File.Delete(Path.Combine(repo.Apppath, "db", "docsdb.fdb"))
+        Using dialogs As New ModalDialogs()
+            Dheaddins.Module1.openDBConnection()
+            Assert.Contains("docsdb.fdb", dialogs.Seen.Single())
+        End Using
     End Sub
 
     <Fact>

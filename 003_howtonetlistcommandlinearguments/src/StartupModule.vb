@@ -66,13 +66,15 @@ Module StartupModule
         End Try
     End Function
 
-    Public Function openDBConnection()
+    Public Function openDBConnection(Optional ByVal retry As Boolean = True)
         Try
 
             Dim connstr As New FirebirdSql.Data.Firebird.FbConnectionStringBuilder
             Dim pathstr As String
             Dim Regkey As Microsoft.Win32.Registry
-            pathstr = CType(Registry.CurrentUser.OpenSubKey("Software\EDA", False).GetValue("Apppath"), String)
+            Using key As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\EDA", False)
+                pathstr = CType(key.GetValue("Apppath"), String)
+            End Using
             connstr.Database = pathstr & "\db\docsdb.fdb"
             connstr.UserID = "SYSDBA"
             connstr.Password = "masterkey"
@@ -90,11 +92,13 @@ Module StartupModule
 
             conn.Open()
         Catch ex As Exception
-            ' Only error number 5 signals the main window and retries the open; other errors
-            ' leave conn closed without a message.
-            If Err.Number = 5 Then
+            ' Error number 5 signals the main window and retries the open once; any other error,
+            ' or a second failure, is shown.
+            If Err.Number = 5 And retry Then
                 SendMessageTomainform(1)
-                openDBConnection()
+                openDBConnection(False)
+            Else
+                MessageBox.Show(ex.Message, "openDBConnection")
             End If
         End Try
     End Function
@@ -104,6 +108,7 @@ Module StartupModule
         hwndTarget = VBNET_WindowHandle()
         ' A zero handle means no window was found, so nothing is sent.
         If Not ptrnull.Equals(hwndTarget) Then
+            MessageId = RegisterWindowMessage(VBNET_WINDOWTITLE_SERVER)
             SendMessage(hwndTarget, MessageId, 2, num)
         End If
     End Sub
@@ -121,7 +126,7 @@ Module StartupModule
         Dim IdText As String
         Dim s As String = "000000000000000"
 
-        ' Any failure here makes the function return Nothing.
+        ' Any failure here is shown and makes the function return Nothing.
         Try
             ' An empty table gives a null maximum, which becomes "" so numbering starts at 1.
             IdText = CType(IIf(IsDBNull(Cmd.ExecuteScalar), "", Cmd.ExecuteScalar), String)
@@ -137,6 +142,7 @@ Module StartupModule
             IdText = Right(s & IdText, IntIdLength - 3)
             GetMaxNo = PFix & IdText
         Catch ex As Exception
+            MessageBox.Show(Err.Number & "   " & Err.Description, "GetMaxNo")
         Finally
             Cmd.Dispose()
         End Try

@@ -19,9 +19,9 @@ Public Class clsWindowMessaging
     End sub
 
     Public Sub Dispose() Implements System.IDisposable.Dispose
-        ' Skip the release when no handle is attached, such as on a second Dispose call.
+        ' Skip the destroy when no handle is attached, such as on a second Dispose call.
         If Not Me.Handle.Equals(IntPtr.Zero) Then
-            Me.ReleaseHandle()
+            Me.DestroyHandle()
         End If
     End Sub
 

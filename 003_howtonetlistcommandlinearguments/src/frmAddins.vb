@@ -80,6 +80,7 @@ Partial Public Class frmAddins
                 parentNode.Nodes.Add(theNode)
                 theNode.Nodes.Add("*")
             End While
+            dt.Close()
             dt = Nothing
         Catch ex As Exception
 
@@ -224,13 +225,13 @@ Partial Public Class frmAddins
                 End If
             Next i
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, DHETitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Function
 
     ''' <summary>
-    ''' Inserts folder rows, then stores files, then closes the connection and the form. On an error
-    ''' the connection is closed but the form stays open.
+    ''' Inserts folder rows, then stores files, then closes the connection and the form. An error is
+    ''' shown, and the connection and the form are closed.
     ''' </summary>
     Private Sub cmdSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSave.Click
         Dim insCmd As FbCommand
@@ -267,6 +268,7 @@ Partial Public Class frmAddins
                     Else
                         replace = False
                     End If
+                    dr1.Close()
 
                     If replace = False Then
                         ' The folder gets a new FDR id and a new FFI footer, and its children use
@@ -343,9 +345,11 @@ Partial Public Class frmAddins
             SendMessageTomainform(3)
             Me.Close()
         Catch ex As Exception
+            MessageBox.Show(ex.Message, DHETitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
             conn.Close()
             FbConnection.ClearAllPools()
             SendMessageTomainform(3)
+            Me.Close()
         End Try
     End Sub
 
@@ -362,6 +366,7 @@ Partial Public Class frmAddins
         Dim i As Integer
         Dim fdrname As String
         Dim folderCounter As Integer = pnt
+        Dim singleFiles As Integer = firstFileCount
         Dim ppCnt As Integer
         Dim FldName As String
         Dim RfileName As String
@@ -497,12 +502,14 @@ Partial Public Class frmAddins
                 ' sename is the part of the path before the current top folder's name. When the
                 ' next entry no longer starts with it, the next chosen folder's files begin and
                 ' foldercnt moves to that folder's offset. Folders with the same parent have equal
-                ' offsets.
-                sename = fdrname.Remove(index1(foldercnt), fdrname.Length - index1(foldercnt))
-                If listbox1.Items.Count > 0 Then
-                    If listbox1.Items(0).StartsWith(sename) Then
-                    Else
-                        foldercnt = foldercnt + 1
+                ' offsets. Single files belong to no chosen folder and move nothing.
+                If i >= singleFiles Then
+                    sename = fdrname.Remove(index1(foldercnt), fdrname.Length - index1(foldercnt))
+                    If listbox1.Items.Count > 0 Then
+                        If listbox1.Items(0).StartsWith(sename) Then
+                        Else
+                            foldercnt = foldercnt + 1
+                        End If
                     End If
                 End If
 
@@ -510,7 +517,8 @@ Partial Public Class frmAddins
             dataset1 = Nothing
             dataadp = Nothing
         Catch ex As Exception
-
+            ' cmdSave_Click shows the error.
+            Throw
         End Try
 
     End Sub
@@ -550,6 +558,7 @@ Partial Public Class frmAddins
                         collFld.Add(dtReader.Item("FolderFooter"))
                     End If
                 Loop
+                dtReader.Close()
                 ' These rows are deleted only after their children's footers are read, so the next
                 ' level can still be reached.
                 dtadp1.DeleteCommand = New FbCommand("Delete from folderstructure where Folderheader = @folderheader", conn)

@@ -83,6 +83,53 @@ Public Class ImporterTests
     End Sub
 
     <Fact>
+    Public Sub ASingleFileFromAnotherFolderLeavesTheChosenFolderFilesInTheirFolders()
+        repo = New Repository()
+        Dim other = Path.Combine(Path.GetTempPath(), "o" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(other)
+        File.WriteAllText(Path.Combine(other, "loose.txt"), "loose")
+        Try
+            Import({"My Cabinet", "My Drawer"}, {Arg("Photos"), (other & "/loose.txt").Replace("/", "\")})
+        Finally
+            Directory.Delete(other, True)
+        End Try
+        Assert.Equal("FDR000000000001", FileRow("loose.txt")("folderid"))
+        Assert.Equal(Folder("Photos")("folderid"), FileRow("a.txt")("folderid"))
+        Assert.Equal(Folder("May")("folderid"), FileRow("c.txt")("folderid"))
+    End Sub
+
+    <Fact>
+    Public Sub AFileThatCannotBeReadIsReportedAndTheDialogCloses()
+        repo = New Repository()
+        Dim gone = Path.Combine(work, "gone")
+        Directory.CreateDirectory(gone)
+        File.WriteAllText(Path.Combine(gone, "lost.txt"), "lost")
+        Using dialogs As New ModalDialogs()
+            dialogs.OnForm = Sub(f)
+                                 ModalDialogs.SelectNode(f, {"My Cabinet", "My Drawer"})
+                                 Directory.Delete(gone, True)
+                                 CType(f.Controls.Find("cmdSave", True)(0), Button).PerformClick()
+                             End Sub
+            StartupModule.Main({Arg("gone\lost.txt")})
+            Assert.Contains("lost.txt", dialogs.Seen.Single())
+        End Using
+        Assert.Empty(repo.Rows("select * from container"))
+    End Sub
+
+    <Fact>
+    Public Sub OpenDBConnectionShowsWhyItFailedAndRetriesOnlyOnce()
+        repo = New Repository()
+        File.Delete(Path.Combine(repo.Apppath, "db", "docsdb.fdb"))
+        Using dialogs As New ModalDialogs()
+            StartupModule.openDBConnection()
+            Assert.Contains("docsdb.fdb", dialogs.Seen.Single())
+            Registry.CurrentUser.DeleteSubKeyTree("Software\EDA")
+            StartupModule.openDBConnection()
+            Assert.Equal(2, dialogs.Seen.Count)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ImportsIntoAChosenFolderAndOkIsEnabledOnlyOnDrawersAndFolders()
         repo = New Repository()
         Import({"My Cabinet", "My Drawer"}, {Arg("Photos\2021")})

@@ -53,42 +53,47 @@ Imports System.Management
 
         Try
 
-            ' The whole removal runs in one Try with an empty Catch. The first step that throws
-            ' skips every later step, and Uninstall still reports success.
+            ' A step that throws skips the steps after it; the error is shown.
             MyBase.Uninstall(stateSaver)
 
-            ' OpenSubKey returns Nothing when the key is absent, so a missing add-in key throws
-            ' here and the steps after it do not run.
-            Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\word\Addins\Dheaddins.Connect", True).SetValue("Description", "NA")
-            Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\word\Addins\Dheaddins.Connect", True).SetValue("LoadBehavior", "3")
+            ' OpenSubKey returns Nothing when the key is absent; a host without the add-in key is
+            ' skipped.
+            Using key As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\word\Addins\Dheaddins.Connect", True)
+                key?.SetValue("Description", "NA")
+                key?.SetValue("LoadBehavior", "3")
+            End Using
 
-            Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\excel\Addins\Dheaddins.Connect", True).SetValue("Description", "NA")
-            Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\excel\Addins\Dheaddins.Connect", True).SetValue("LoadBehavior", "3")
+            Using key As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\excel\Addins\Dheaddins.Connect", True)
+                key?.SetValue("Description", "NA")
+                key?.SetValue("LoadBehavior", "3")
+            End Using
 
-            Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\PowerPoint\Addins\Dheaddins.Connect", True).SetValue("Description", "NA")
-            Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\PowerPoint\Addins\Dheaddins.Connect", True).SetValue("LoadBehavior", "3")
+            Using key As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\PowerPoint\Addins\Dheaddins.Connect", True)
+                key?.SetValue("Description", "NA")
+                key?.SetValue("LoadBehavior", "3")
+            End Using
 
-            ' DeleteSubKeyTree throws if the key does not exist, so the shortcut and file deletes
-            ' below are skipped on a second uninstall.
-            Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\IXTETOR")
+            ' A key that is already gone, as on a second uninstall, is no error.
+            Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\IXTETOR", False)
 
 
             Dim AplicactionPath As String
             AplicactionPath = System.Environment.GetFolderPath(System.Environment.SpecialFolder.SendTo)
             RemoveShortCutOnSendto(AplicactionPath)
 
-            ' File.Delete ignores a missing file but throws when the folder is missing. These
-            ' paths are fixed to one profile rather than taken from the current user.
-            System.IO.File.Delete("C:\Documents and Settings\Administrator\Application Data\Microsoft\Office\Excel10.pip")
-            System.IO.File.Delete("C:\Documents and Settings\Administrator\Application Data\Microsoft\Excel\Excel10.xlb")
-            System.IO.File.Delete("C:\Documents and Settings\Administrator\Application Data\Microsoft\Office\PowerP.pip")
-            System.IO.File.Delete("C:\Documents and Settings\Administrator\Application Data\Microsoft\PowerPoint\Ppt10.pcb")
-            System.IO.File.Delete("C:\Documents and Settings\Administrator\Application Data\Microsoft\Office\Word.pip")
-            System.IO.File.Delete("C:\Documents and Settings\Administrator\Application Data\Microsoft\Templates\Normal.dot")
+            ' The Office cache files of the current user; a file or folder that is not there is
+            ' skipped.
+            Dim AppData As String = System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData)
+            If System.IO.File.Exists(AppData & "\Microsoft\Office\Excel10.pip") Then System.IO.File.Delete(AppData & "\Microsoft\Office\Excel10.pip")
+            If System.IO.File.Exists(AppData & "\Microsoft\Excel\Excel10.xlb") Then System.IO.File.Delete(AppData & "\Microsoft\Excel\Excel10.xlb")
+            If System.IO.File.Exists(AppData & "\Microsoft\Office\PowerP.pip") Then System.IO.File.Delete(AppData & "\Microsoft\Office\PowerP.pip")
+            If System.IO.File.Exists(AppData & "\Microsoft\PowerPoint\Ppt10.pcb") Then System.IO.File.Delete(AppData & "\Microsoft\PowerPoint\Ppt10.pcb")
+            If System.IO.File.Exists(AppData & "\Microsoft\Office\Word.pip") Then System.IO.File.Delete(AppData & "\Microsoft\Office\Word.pip")
+            If System.IO.File.Exists(AppData & "\Microsoft\Templates\Normal.dot") Then System.IO.File.Delete(AppData & "\Microsoft\Templates\Normal.dot")
 
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, DHETitle)
         End Try
     End Sub
 
@@ -199,9 +204,7 @@ Imports System.Management
                     MsgBox("One or more drives on your PC is formatted with FAT32 partition. Please note the maximum file size supported by a FAT32 partition is 4 GB. Since Melranex uses a single database file to store all your information,it is recommended to install Melranex on a drive with NTFS partition to avoid this limitation.", MsgBoxStyle.Information, DHETitle)
 
                     Exit Do
-                Else
-                    ' This is shown for every drive checked before the first FAT32 one, whatever
-                    ' its actual file system.
+                ElseIf FileSystemName(operandType.Current) = "NTFS" Then
                     MsgBox("NTFS")
                 End If
             Loop

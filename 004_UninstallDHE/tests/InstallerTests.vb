@@ -45,11 +45,10 @@ Public Class InstallerTests
     End Sub
 
     <Fact>
-    Public Sub InstallWithoutFat32ShowsNtfsForEveryDriveAndNoWarning()
+    Public Sub InstallWithoutFat32ShowsNoWarningAndNoOtherFileSystemAsNtfs()
         Using dialogs As New ModalDialogs()
             InstallUtil.Run(GetType(myinstaller).Assembly, False)
-            Assert.DoesNotContain(dialogs.Seen, Function(s) s.Contains("FAT32"))
-            Assert.Equal(IO.Directory.GetLogicalDrives().Length, dialogs.Seen.Where(Function(s) s.EndsWith(": NTFS")).Count())
+            Assert.DoesNotContain(dialogs.Seen, Function(s) s.Contains("FAT32") OrElse s.EndsWith(": NTFS"))
         End Using
     End Sub
 
@@ -74,9 +73,22 @@ Public Class InstallerTests
     End Sub
 
     <Fact>
-    Public Sub UninstallWithoutTheAddinKeysStopsBeforeRemovingTheProductKey()
+    Public Sub UninstallWithoutSomeAddinKeysStillCleansUpAndAgainFindsNothingToReport()
+        Registry.CurrentUser.CreateSubKey(String.Format(AddinKey, "excel")).SetValue("Description", "dhe addins")
         Registry.CurrentUser.CreateSubKey("Software\IXTETOR").SetValue("Apppath", "/opt/dhe")
-        InstallUtil.Run(GetType(myinstaller).Assembly, True)
-        Assert.NotNull(Registry.CurrentUser.OpenSubKey("Software\IXTETOR"))
+        Dim appData = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
+        Dim cached = {"Microsoft\Templates\Normal.dot", "Microsoft\Office\Word.pip"}.Select(Function(f) IO.Path.Combine(appData, f.Replace("\", "/"))).ToArray()
+        For Each f In cached
+            IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(f))
+            IO.File.WriteAllText(f, "cache")
+        Next
+        Using dialogs As New ModalDialogs()
+            InstallUtil.Run(GetType(myinstaller).Assembly, True)
+            InstallUtil.Run(GetType(myinstaller).Assembly, True)
+            Assert.Empty(dialogs.Seen)
+        End Using
+        Assert.Equal("NA", Registry.CurrentUser.OpenSubKey(String.Format(AddinKey, "excel")).GetValue("Description"))
+        Assert.Null(Registry.CurrentUser.OpenSubKey("Software\IXTETOR"))
+        Assert.All(cached, Sub(f) Assert.False(IO.File.Exists(f)))
     End Sub
 End Class
