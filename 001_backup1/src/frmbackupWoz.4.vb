@@ -420,11 +420,16 @@ FirstDisk:
 
         'build backupdirectory structure
 
-        Dim structurepath As String = IIf(txtFilename.Text.EndsWith(".gbk"), "\" & txtFilename.Text, "\" & txtFilename.Text & ".gbk")
-        ' The trailing backslash is stripped so that joining with "\" below does not produce a
-        ' double separator.
-        BackupLocation = IIf(txtLocation.Text.EndsWith("\"), txtLocation.Text.Substring(0, txtLocation.TextLength - 1), txtLocation.Text)
-        BackupDirectory = BackupLocation & "\" & txtFilename.Text
+        Dim structurepath As String
+        ' This runs on the worker thread that BackupNow starts, so the form's controls are read
+        ' and written on their own thread, through Invoke.
+        Invoke(New MethodInvoker(Sub()
+                                     structurepath = IIf(txtFilename.Text.EndsWith(".gbk"), "\" & txtFilename.Text, "\" & txtFilename.Text & ".gbk")
+                                     ' The trailing backslash is stripped so that joining with "\" below does
+                                     ' not produce a double separator.
+                                     BackupLocation = IIf(txtLocation.Text.EndsWith("\"), txtLocation.Text.Substring(0, txtLocation.TextLength - 1), txtLocation.Text)
+                                     BackupDirectory = BackupLocation & "\" & txtFilename.Text
+                                 End Sub))
 
         FBincr = 0
 
@@ -434,11 +439,11 @@ FirstDisk:
             ' From here on, BackupLocation holds the path of the first part:
             ' location\name\name.gbk.
             BackupLocation = BackupDirectory & structurepath
-            CmdCancel.Text = ("&Cancel")
+            Invoke(New MethodInvoker(Sub() CmdCancel.Text = ("&Cancel")))
 
             FBLen = FileLen(DBPath & "\DV Docs\docsdb.fdb")
 
-            lblmessage.Text = "Preparing for backup"
+            Invoke(New MethodInvoker(Sub() lblmessage.Text = "Preparing for backup"))
             'get sources...
             Application.DoEvents()
 
@@ -465,9 +470,9 @@ FirstDisk:
             Loop Until FBLen <= 0
 
             fback.BackupFiles.AddRange(colBackups)
-            lblmessage.Text = "Backing up data. This may take longer depending on the size of documents repository"
+            Invoke(New MethodInvoker(Sub() lblmessage.Text = "Backing up data. This may take longer depending on the size of documents repository"))
             fback.Execute()
-            lblmessage.Text = "Backup completed successfully"
+            Invoke(New MethodInvoker(Sub() lblmessage.Text = "Backup completed successfully"))
 
             'writing conf file for backup
 
@@ -484,11 +489,11 @@ FirstDisk:
             Select Case Err.Number
                 Case 5
                     MessageBox.Show("Backup aborted by user", Title, MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                    lblmessage.Text = "Backup aborted by user"
-                    CmdCancel.Enabled = True
+                    Invoke(New MethodInvoker(Sub() lblmessage.Text = "Backup aborted by user"))
+                    Invoke(New MethodInvoker(Sub() CmdCancel.Enabled = True))
                 Case Else
                     MessageBox.Show(ex.Message & "  " & Err.Number, "Backup Local")
-                    lblmessage.Text = "Backup failed due to errors "
+                    Invoke(New MethodInvoker(Sub() lblmessage.Text = "Backup failed due to errors "))
             End Select
 
 
@@ -499,9 +504,11 @@ FirstDisk:
 
             End If
             ' Runs on success and on failure alike, so the dialog always ends in a closable state.
-            CmdCancel.Text = ("&Close")
-            PicStatusImage.Visible = False
-            lblStatus.Visible = False
+            Invoke(New MethodInvoker(Sub()
+                                         CmdCancel.Text = ("&Close")
+                                         PicStatusImage.Visible = False
+                                         lblStatus.Visible = False
+                                     End Sub))
 
         End Try
     End Sub

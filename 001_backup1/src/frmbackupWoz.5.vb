@@ -317,7 +317,7 @@ Partial Public Class frmbackupWoz
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Writeconfig")
-            lblmessage.Text = "Backup failed due to errors "
+            Invoke(New MethodInvoker(Sub() lblmessage.Text = "Backup failed due to errors "))
             Exit Sub
         End Try
     End Sub

@@ -93,12 +93,18 @@ Public Class WizardTests
     <Fact>
     Public Sub BacksUpLocallyAndRestoresTheBackedUpRows()
         Dim message As String = Nothing
-        RunWizard({}, Sub(w)
-                          ToScheduleTab(w, "Nightly")
-                          w.optbackupnow.Checked = True
-                          NextAndWait(w)
-                          message = w.lblmessage.Text
-                      End Sub)
+        ' The backup's worker thread must leave the form's controls to their own thread.
+        Control.CheckForIllegalCrossThreadCalls = True
+        Try
+            RunWizard({}, Sub(w)
+                              ToScheduleTab(w, "Nightly")
+                              w.optbackupnow.Checked = True
+                              NextAndWait(w)
+                              message = w.lblmessage.Text
+                          End Sub)
+        Finally
+            Control.CheckForIllegalCrossThreadCalls = False
+        End Try
         Assert.Equal("Backup completed successfully", message)
         Dim conf = File.ReadAllLines(Path.Combine(work, "Nightly", "DVbakconf.dvf"))
         Assert.Equal({"1", "Nightly.gbk"}, conf.Take(2))
