@@ -489,8 +489,10 @@ FirstDisk:
             Select Case Err.Number
                 Case 5
                     MessageBox.Show("Backup aborted by user", Title, MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                    Invoke(New MethodInvoker(Sub() lblmessage.Text = "Backup aborted by user"))
-                    Invoke(New MethodInvoker(Sub() CmdCancel.Enabled = True))
+                    Invoke(New MethodInvoker(Sub()
+                                                 lblmessage.Text = "Backup aborted by user"
+                                                 CmdCancel.Enabled = True
+                                             End Sub))
                 Case Else
                     MessageBox.Show(ex.Message & "  " & Err.Number, "Backup Local")
                     Invoke(New MethodInvoker(Sub() lblmessage.Text = "Backup failed due to errors "))

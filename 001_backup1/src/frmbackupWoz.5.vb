@@ -275,8 +275,7 @@ Partial Public Class frmbackupWoz
                     ' closed through the Cancel button.
                     If read.IsClosed Then
                         MessageBox.Show("Database test failed Click OK to revert the database", Title, MessageBoxButtons.OK, MessageBoxIcon.Error)
-                        Kill(DBPath & "\DV Docs\docsdb.fdb")
-                        Rename(DBPath & "\DV Docs\Restorepoint.111", DBPath & "\DV Docs\docsdb.fdb")
+                        RevertSafePoint()
                         CmdCancel.Text = "&Close"
                         CmdCancel.PerformClick()
                         Exit Function

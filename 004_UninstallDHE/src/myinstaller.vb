@@ -84,12 +84,9 @@ Imports System.Management
             ' The Office cache files of the current user; a file or folder that is not there is
             ' skipped.
             Dim AppData As String = System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData)
-            If System.IO.File.Exists(AppData & "\Microsoft\Office\Excel10.pip") Then System.IO.File.Delete(AppData & "\Microsoft\Office\Excel10.pip")
-            If System.IO.File.Exists(AppData & "\Microsoft\Excel\Excel10.xlb") Then System.IO.File.Delete(AppData & "\Microsoft\Excel\Excel10.xlb")
-            If System.IO.File.Exists(AppData & "\Microsoft\Office\PowerP.pip") Then System.IO.File.Delete(AppData & "\Microsoft\Office\PowerP.pip")
-            If System.IO.File.Exists(AppData & "\Microsoft\PowerPoint\Ppt10.pcb") Then System.IO.File.Delete(AppData & "\Microsoft\PowerPoint\Ppt10.pcb")
-            If System.IO.File.Exists(AppData & "\Microsoft\Office\Word.pip") Then System.IO.File.Delete(AppData & "\Microsoft\Office\Word.pip")
-            If System.IO.File.Exists(AppData & "\Microsoft\Templates\Normal.dot") Then System.IO.File.Delete(AppData & "\Microsoft\Templates\Normal.dot")
+            For Each CacheFile As String In {"\Microsoft\Office\Excel10.pip", "\Microsoft\Excel\Excel10.xlb", "\Microsoft\Office\PowerP.pip", "\Microsoft\PowerPoint\Ppt10.pcb", "\Microsoft\Office\Word.pip", "\Microsoft\Templates\Normal.dot"}
+                If System.IO.File.Exists(AppData & CacheFile) Then System.IO.File.Delete(AppData & CacheFile)
+            Next
 
 
         Catch ex As Exception
