@@ -78,7 +78,7 @@ Partial Public Class frmbackupWoz
                     dname = disk("DriveType").ToString
                     ' DriveType 3 is a local fixed disk in WMI, so removable, network and optical
                     ' drives are skipped.
-                    If CDbl(dname) = 3 Then
+                    If CDbl(dname) = LocalDisk Then
                         Dim spac As ULong = disk("FreeSpace")
                         If CLng(spac.ToString) > filelen Then
                             TmpDir = drives(x).Substring(0, 2) & "\" & Rnd()
@@ -185,7 +185,7 @@ Partial Public Class frmbackupWoz
                     disk = New System.Management.ManagementObject("win32_logicaldisk.deviceid='" & drives(x).Substring(0, 2) & "'")
                     disk.Get()
                     dname = disk("DriveType").ToString
-                    If CDbl(dname) = 3 Then
+                    If CDbl(dname) = LocalDisk Then
                         If StrComp(dbdrive, drives(x).Substring(0, 2)) = 0 Then
                             Dim freespace As ULong = disk("FreeSpace")
                             If CLng(freespace.ToString) > 2 * dbdirectory Then

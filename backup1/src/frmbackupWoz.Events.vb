@@ -101,16 +101,15 @@ Partial Public Class frmbackupWoz
                     MagicCD.UnlockMedium()
                 End If
                 PicStatusImage.Visible = False
-                ' ThreadState 256 is Aborted. Until the worker thread has reached it, Close stays
-                ' disabled so the form cannot exit while the thread is still running.
-                If thbackup.ThreadState <> 256 Then
+                ' Until the worker thread has reached Aborted, Close stays disabled so the form
+                ' cannot exit while the thread is still running.
+                If thbackup.ThreadState <> Threading.ThreadState.Aborted Then
                     CmdCancel.Enabled = False
                 End If
 
                 Return
             End If
-            ' State 1 is ConnectionState.Open.
-            If conn.State = 1 Then
+            If conn.State = ConnectionState.Open Then
                 conn.Close()
             End If
             ' If the MainAPP flag reads "1", dhe.exe is started and the flag is reset to 0. The
@@ -140,12 +139,12 @@ Partial Public Class frmbackupWoz
         Try
             lDrives = System.IO.Directory.GetLogicalDrives()
             For Each lDrive In lDrives
-                ' Only drives of type 5 are listed. cnt counts only those drives, so the nth such
+                ' Only CD drives are listed. cnt counts only those drives, so the nth such
                 ' drive is paired with MagicCD.DeviceName(n) and rmDrives(n). This assumes both
                 ' sources list the drives in the same order.
                 uDrive = GetDriveType(lDrive)
                 Select Case uDrive
-                    Case 5
+                    Case CD
                         ' Both combos get the same entries in the same order. Their SelectedIndex
                         ' can therefore be passed straight to MagicCD.SelectDevice.
                         cmbdrivelist.Items.Add(lDrive & " [" & MagicCD.DeviceName(cnt) & "]")
@@ -182,7 +181,7 @@ Partial Public Class frmbackupWoz
             ConnStr.Database = DBPath & "\DV Docs\docsdb.fdb"
             ConnStr.UserID = "SYSDBA"
             ConnStr.Password = "YOUR_DB_PASSWORD"
-            ConnStr.ServerType = 1
+            ConnStr.ServerType = FirebirdSql.Data.Firebird.FbServerType.Embedded
             ConnStr.Dialect = 3
 
             ' For a scheduled run the wizard moves past the first tab without user input.
