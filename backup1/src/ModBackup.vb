@@ -23,7 +23,7 @@ Module ModBackup
     Public customImage(NUM_OF_IMAGES) As Image
     Public Title As String = "Docsvault Office Edition"
     Friend ImageFileName() As String = {"BackUp.png", "CD.gif", "CDRestore.gif", "File.gif", "FileRestore.gif", "Restore.png", "CD.png", "CDRestore.png", "File.png", "FileRestore.png"}
-    Friend Sub LoadCustomCursors()
+    Friend Sub LoadCustomImages()
         Dim ResourceName As String = Reflection.Assembly.GetExecutingAssembly().GetName().Name.ToString
         Dim BitmapStream As Stream
         Dim CurAssm As Reflection.Assembly = Reflection.Assembly.GetExecutingAssembly()
@@ -68,7 +68,7 @@ Module ModBackup
    Public Sub main(ByVal StrArgs() As String)
         Try
             Dim frmNewbackup As frmbackupWoz
-            Call LoadCustomCursors()
+            Call LoadCustomImages()
             Application.EnableVisualStyles()
 
             ' With no arguments the wizard runs interactively. Any first argument other than /SCH

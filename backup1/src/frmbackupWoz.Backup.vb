@@ -311,14 +311,14 @@ FirstDisk:
         Dim i As Integer
         Dim Bakfilelen As Long
         Dim strFname As String
-        Dim FBincr As Long		'Specifies  Incremental number for file generation purpose
-        Dim BackupDirectory As String
+        Dim partSize As Long
+        Dim firstPartPath As String
         If Not Directory.Exists(TmpDir) Then
             Directory.CreateDirectory(TmpDir)
         End If
-        BackupDirectory = TmpDir & "\" & IIf(txtFilename.Text.EndsWith(".gbk"), txtFilename.Text, txtFilename.Text & ".gbk")
+        firstPartPath = TmpDir & "\" & IIf(txtFilename.Text.EndsWith(".gbk"), txtFilename.Text, txtFilename.Text & ".gbk")
 
-        Dim fsol As New System.IO.FileInfo(DBPath & "\DV Docs\docsdb.fdb")
+        Dim dbFile As New System.IO.FileInfo(DBPath & "\DV Docs\docsdb.fdb")
 
 
         BackupForCD = False
@@ -329,7 +329,7 @@ FirstDisk:
             lblmessage.Text = "Preparing data for backup."
             'get sources...
 
-            Bakfilelen = fsol.Length
+            Bakfilelen = dbFile.Length
             Application.DoEvents()
 
             fback.ConnectionString = ConnStr.ToString
@@ -340,18 +340,18 @@ FirstDisk:
             i = 0
             ' The first three characters of the size choice give megabytes. For example, a value
             ' starting with 650 gives 650 * 1024 * 1024 = 681,574,400 bytes per part.
-            FBincr = Val(cmdsplitCD.Text.Substring(0, 3))
-            FBincr = FBincr * 1024
-            FBincr = FBincr * 1024
+            partSize = Val(cmdsplitCD.Text.Substring(0, 3))
+            partSize = partSize * 1024
+            partSize = partSize * 1024
             Dim colBackups As New Microsoft.VisualBasic.Collection
             ' Adds one part per chunk until the database length is used up, with at least one
             ' part. For example, a 1,500 MB database with 650 MB parts gives name.gbk, name1.gbk
             ' and name2.gbk.
             Do
-                strFname = BackupDirectory.Substring(0, BackupDirectory.LastIndexOf(".")) & IIf(i > 0, i, "") & ".gbk"
-                colBackups.Add(New FirebirdSql.Data.Firebird.Services.FbBackupFile(strFname, FBincr))
+                strFname = firstPartPath.Substring(0, firstPartPath.LastIndexOf(".")) & IIf(i > 0, i, "") & ".gbk"
+                colBackups.Add(New FirebirdSql.Data.Firebird.Services.FbBackupFile(strFname, partSize))
 
-                Bakfilelen -= FBincr
+                Bakfilelen -= partSize
                 i += 1
             Loop Until Bakfilelen <= 0
             fback.BackupFiles.AddRange(colBackups)
@@ -365,13 +365,13 @@ FirstDisk:
             objWriter.WriteLine(fback.BackupFiles.Count)
             objWriter.WriteLine(IIf(txtFilename.Text.EndsWith(".gbk"), txtFilename.Text, txtFilename.Text & ".gbk"))
             objWriter.WriteLine(Format(Now, "MM/dd/yyyy, hh:mm tt"))
-            objWriter.WriteLine(FBincr)
+            objWriter.WriteLine(partSize)
             objWriter.WriteLine(dirSize(TmpDir))
             objWriter.Close()
 
             ' This state is set only after success, so later discs skip the backup and resume
             ' burning from part 0 on this set.
-            BackupFilename = BackupDirectory
+            BackupFilename = firstPartPath
             TotalFilestoBurn = fback.BackupFiles.Count
             FilesBurnedonDisk = 0
             DataPrepared = True
@@ -414,7 +414,7 @@ FirstDisk:
 
         Dim FBLen As Long
         Dim strFname As String
-        Dim FBincr As Integer		'Specifies  Incremental number for file generation
+        Dim partSize As Integer
         Dim BackupLocation As String
         Dim BackupDirectory As String
 
@@ -431,7 +431,7 @@ FirstDisk:
                                      BackupDirectory = BackupLocation & "\" & txtFilename.Text
                                  End Sub))
 
-        FBincr = 0
+        partSize = 0
 
         Try
             Directory.CreateDirectory(BackupDirectory)
@@ -455,17 +455,17 @@ FirstDisk:
             Dim i As Integer = 0
             ' The part size is 1024 * 1024 * 1024 = 1,073,741,824 bytes, which still fits in
             ' Integer.
-            FBincr = 1024
-            FBincr = FBincr * 1024
-            FBincr = FBincr * 1024
+            partSize = 1024
+            partSize = partSize * 1024
+            partSize = partSize * 1024
 
             Dim colBackups As New Microsoft.VisualBasic.Collection
             ' Uses the same naming as the disc backup. For example, a 2.5 GiB database gives
             ' name.gbk, name1.gbk and name2.gbk.
             Do
                 strFname = BackupLocation.Substring(0, BackupLocation.LastIndexOf(".")) & IIf(i > 0, i, "") & ".gbk"
-                colBackups.Add(New FirebirdSql.Data.Firebird.Services.FbBackupFile(strFname, FBincr))
-                FBLen -= FBincr
+                colBackups.Add(New FirebirdSql.Data.Firebird.Services.FbBackupFile(strFname, partSize))
+                FBLen -= partSize
                 i += 1
             Loop Until FBLen <= 0
 
@@ -477,12 +477,12 @@ FirstDisk:
             'writing conf file for backup
 
             Dim backuplength As Long = dirSize(BackupDirectory)
-            If FBincr = 0 Then
-                FBincr = backuplength
+            If partSize = 0 Then
+                partSize = backuplength
             End If
             BackupDirectory = BackupDirectory & "\DVbakconf.dvf"
             ' The leading backslash is dropped so the config records only the file name.
-            Writeconfig(structurepath.Substring(1, structurepath.Length - 1), fback.BackupFiles.Count, FBincr, BackupDirectory, backuplength)
+            Writeconfig(structurepath.Substring(1, structurepath.Length - 1), fback.BackupFiles.Count, partSize, BackupDirectory, backuplength)
             Exit Sub
 
         Catch ex As Exception

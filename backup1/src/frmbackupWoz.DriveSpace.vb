@@ -35,19 +35,19 @@ Partial Public Class frmbackupWoz
     ''' drives, and TmpDir is set to the first that fits.
     ''' </summary>
     Public Function chkDriveSpace(ByVal LocalBackup As Boolean) As Boolean
-        Dim dbdirectory As Double
+        Dim dbSize As Double
         Dim disk As Object
-        Dim dvdrv As String
+        Dim backupDrive As String
         If LocalBackup = True Then
-            dvdrv = txtLocation.Text.Substring(0, 2)
-            dbdirectory = FileLen(DBPath & "\DV Docs\docsdb.fdb")
+            backupDrive = txtLocation.Text.Substring(0, 2)
+            dbSize = FileLen(DBPath & "\DV Docs\docsdb.fdb")
 
             ' WMI expects the device id as a drive letter plus colon, e.g. "D:", hence the
             ' two-character prefix.
-            disk = New System.Management.ManagementObject("win32_logicaldisk.deviceid='" & dvdrv & "'")
+            disk = New System.Management.ManagementObject("win32_logicaldisk.deviceid='" & backupDrive & "'")
             disk.Get()
             Dim space As ULong = disk("FreeSpace")
-            If CLng(space.ToString) > dbdirectory Then
+            If CLng(space.ToString) > dbSize Then
                 Return True
             Else
                 Return False
@@ -56,13 +56,13 @@ Partial Public Class frmbackupWoz
 
 
             Dim filelen As Double
-            Dim sldrv As String
+            Dim tempDrive As String
             Dim drives As String()
-            Dim dname As String
-            sldrv = Path.GetTempPath.Substring(0, 2)
+            Dim driveType As String
+            tempDrive = Path.GetTempPath.Substring(0, 2)
             filelen = Microsoft.VisualBasic.FileLen(DBPath & "\DV Docs\docsdb.fdb")
             drives = IO.Directory.GetLogicalDrives
-            disk = New System.Management.ManagementObject("win32_logicaldisk.deviceid='" & sldrv & "'")
+            disk = New System.Management.ManagementObject("win32_logicaldisk.deviceid='" & tempDrive & "'")
             disk.Get()
             Dim freespace As ULong = disk("FreeSpace")
             If CLng(freespace.ToString) > filelen Then
@@ -72,13 +72,13 @@ Partial Public Class frmbackupWoz
                 Return True
             End If
             For x As Integer = 0 To drives.Length - 1
-                If drives(x).Substring(0, 2) <> sldrv Then
+                If drives(x).Substring(0, 2) <> tempDrive Then
                     disk = New System.Management.ManagementObject("win32_logicaldisk.deviceid='" & drives(x).Substring(0, 2) & "'")
                     disk.Get()
-                    dname = disk("DriveType").ToString
+                    driveType = disk("DriveType").ToString
                     ' DriveType 3 is a local fixed disk in WMI, so removable, network and optical
                     ' drives are skipped.
-                    If CDbl(dname) = LocalDisk Then
+                    If CDbl(driveType) = LocalDisk Then
                         Dim spac As ULong = disk("FreeSpace")
                         If CLng(spac.ToString) > filelen Then
                             TmpDir = drives(x).Substring(0, 2) & "\" & Rnd()
@@ -100,7 +100,7 @@ Partial Public Class frmbackupWoz
     Public Function restoreCheck(ByVal LocalRestore As Boolean) As Short
         If LocalRestore = True Then
             Dim dbdrive As String
-            Dim dbdirectory As Long
+            Dim backupSize As Long
             Dim disk As Object
             Dim reader As System.IO.StreamReader
             Dim confinfo(5) As String
@@ -116,21 +116,21 @@ Partial Public Class frmbackupWoz
 
             ' The fifth line of DVbakconf.dvf holds the byte size the restore needs. A line that
             ' is not a number fails the conversion to Long.
-            dbdirectory = confinfo(4)
+            backupSize = confinfo(4)
             disk = New System.Management.ManagementObject("win32_logicaldisk.deviceid='" & dbdrive & "'")
             disk.Get()
             Dim space As ULong = disk("FreeSpace")
-            If CLng(space.ToString) > dbdirectory Then
+            If CLng(space.ToString) > backupSize Then
                 Return 0
             Else
                 Return 1
             End If
         Else
-            Dim dbdirectory As Long
-            Dim sldrv As String
+            Dim backupSize As Long
+            Dim tempDrive As String
             Dim dbdrive As String
             Dim drives As String()
-            Dim dname As String
+            Dim driveType As String
             Dim disk As Object
             Dim restPath As String
             Dim reader As System.IO.StreamReader
@@ -149,7 +149,7 @@ Partial Public Class frmbackupWoz
             confinfo(4) = reader.ReadLine
             reader.Close()
 
-            dbdirectory = confinfo(4)
+            backupSize = confinfo(4)
 
             disk = New System.Management.ManagementObject("win32_logicaldisk.deviceid='" & dbdrive & "'")
             disk.Get()
@@ -157,44 +157,44 @@ Partial Public Class frmbackupWoz
 
             ' Returns 1 only when free space is strictly below the needed size. An equal amount
             ' goes on to the temp-folder checks.
-            If CLng(dbfreespace.ToString) < dbdirectory Then
+            If CLng(dbfreespace.ToString) < backupSize Then
                 Return 1
             End If
 
-            sldrv = Path.GetTempPath.Substring(0, 2)
+            tempDrive = Path.GetTempPath.Substring(0, 2)
             drives = IO.Directory.GetLogicalDrives
-            disk = New System.Management.ManagementObject("win32_logicaldisk.deviceid='" & sldrv & "'")
+            disk = New System.Management.ManagementObject("win32_logicaldisk.deviceid='" & tempDrive & "'")
             disk.Get()
             ' When the temp folder shares the database drive, that drive must hold the backup size
             ' twice: once for the temporary copy and once for the restored database.
-            If StrComp(dbdrive, sldrv) = 0 Then
+            If StrComp(dbdrive, tempDrive) = 0 Then
                 Dim freespace As ULong = disk("FreeSpace")
-                If CLng(freespace.ToString) > 2 * dbdirectory Then
+                If CLng(freespace.ToString) > 2 * backupSize Then
                     TmpDir = Path.GetTempPath & Rnd()
                     Return 0
                 End If
             Else
                 Dim freespace As ULong = disk("FreeSpace")
-                If CLng(freespace.ToString) > dbdirectory Then
+                If CLng(freespace.ToString) > backupSize Then
                     TmpDir = Path.GetTempPath & Rnd()
                     Return 0
                 End If
             End If
             For x As Integer = 0 To drives.Length - 1
-                If drives(x).Substring(0, 2) <> sldrv Then
+                If drives(x).Substring(0, 2) <> tempDrive Then
                     disk = New System.Management.ManagementObject("win32_logicaldisk.deviceid='" & drives(x).Substring(0, 2) & "'")
                     disk.Get()
-                    dname = disk("DriveType").ToString
-                    If CDbl(dname) = LocalDisk Then
+                    driveType = disk("DriveType").ToString
+                    If CDbl(driveType) = LocalDisk Then
                         If StrComp(dbdrive, drives(x).Substring(0, 2)) = 0 Then
                             Dim freespace As ULong = disk("FreeSpace")
-                            If CLng(freespace.ToString) > 2 * dbdirectory Then
+                            If CLng(freespace.ToString) > 2 * backupSize Then
                                 TmpDir = drives(x).Substring(0, 2) & "\" & Rnd()
                                 Return 0
                             End If
                         Else
                             Dim freespace As ULong = disk("FreeSpace")
-                            If CLng(freespace.ToString) > dbdirectory Then
+                            If CLng(freespace.ToString) > backupSize Then
                                 TmpDir = drives(x).Substring(0, 2) & "\" & Rnd()
                                 Return 0
                             End If

@@ -570,7 +570,7 @@ Partial Public Class frmbackupWoz
 
     End Sub
 
-    Private Sub MagicCD_OnWriteDone1(ByVal sender As System.Object, ByVal e As AxMCDBURNERCONLib._DMCDBurnerEvents_OnWriteDoneEvent) Handles MagicCD.OnWriteDone
+    Private Sub MagicCD_OnWriteDone(ByVal sender As System.Object, ByVal e As AxMCDBURNERCONLib._DMCDBurnerEvents_OnWriteDoneEvent) Handles MagicCD.OnWriteDone
 
         Try
             If e.failed Then
@@ -620,7 +620,7 @@ Partial Public Class frmbackupWoz
                                 If chkerasecd.Checked Then
                                     ' A disc is treated as blank when every block is free or it
                                     ' has no sessions. A blank disc is burned at once. Any other
-                                    ' disc is erased first, and MagicCD_OnEraseDone1 starts the
+                                    ' disc is erased first, and MagicCD_OnEraseDone starts the
                                     ' burn when the erase finishes.
                                     If (MagicCD.TotalBlocksOnDisc = MagicCD.FreeBlocksOnDisc) Or (MagicCD.SessionsOnDisc = 0) Then
 
@@ -662,7 +662,7 @@ Partial Public Class frmbackupWoz
 
     End Sub
 
-    Private Sub MagicCD_OnEraseDone1(ByVal sender As System.Object, ByVal e As AxMCDBURNERCONLib._DMCDBurnerEvents_OnEraseDoneEvent) Handles MagicCD.OnEraseDone
+    Private Sub MagicCD_OnEraseDone(ByVal sender As System.Object, ByVal e As AxMCDBURNERCONLib._DMCDBurnerEvents_OnEraseDoneEvent) Handles MagicCD.OnEraseDone
         Try
             If e.failed Then
                 MagicCD.EjectMedium()
@@ -672,7 +672,7 @@ Partial Public Class frmbackupWoz
             Else
                 lblmessage.Text = "Media erased successfully"
                 ' This continues the burn that EraseMedia was called for from
-                ' MagicCD_OnWriteDone1.
+                ' MagicCD_OnWriteDone.
                 thbackup = New System.Threading.Thread(AddressOf StartCdburning)
                 thbackup.Start()
             End If

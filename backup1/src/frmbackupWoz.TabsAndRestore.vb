@@ -400,7 +400,7 @@ Partial Public Class frmbackupWoz
 
             lblmessage.Text = "Restore completed successfully"
 
-            If createsafePoint(True) = False Then lblmessage.Text = "Restore failed due to errors "
+            If CreateSafePoint(True) = False Then lblmessage.Text = "Restore failed due to errors "
         Catch ex As Exception
             ' Err.Number 5 is taken as a user abort; every other error is reported as a failure.
             ' On either path the safety copy Restorepoint.111 is put back as the database.
@@ -461,11 +461,11 @@ Partial Public Class frmbackupWoz
         Dim dFiles As FileInfo
         ' The first three characters of the drive entry are taken as its root, such as "E:\",
         ' followed by the chosen backup folder.
-        Dim lstr As String = cmbdrivelist.Text.Substring(0, 3).Trim & cmbRestorepoint.Text & "\"
+        Dim restorePointPath As String = cmbdrivelist.Text.Substring(0, 3).Trim & cmbRestorepoint.Text & "\"
         Try
 
             CmdCancel.Text = "&Cancel"
-            createsafePoint(False)
+            CreateSafePoint(False)
             lblmessage.Text = "Preparing data to restore"
 
             ' TmpDir is emptied and recreated so that only parts of this backup set end up in the
@@ -473,26 +473,26 @@ Partial Public Class frmbackupWoz
             CleanDirectory(TmpDir)
             If Directory.Exists(TmpDir) = False Then Directory.CreateDirectory(TmpDir)
 
-            If File.Exists(lstr & "DVbakconf.dvf") = False Then
+            If File.Exists(restorePointPath & "DVbakconf.dvf") = False Then
                 MessageBox.Show("Please insert the first disk in the backup set", Title, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 RevertSafePoint()
                 Exit Sub
             End If
 
-            File.Copy(lstr & "DVbakconf.dvf", TmpDir & "\" & "DVbakconf.dvf", True)
+            File.Copy(restorePointPath & "DVbakconf.dvf", TmpDir & "\" & "DVbakconf.dvf", True)
             Dim mReader As StreamReader
             Dim Parts As Integer
             Dim erName As String
-            Dim BackupName As String
+            Dim backupDate As String
             Dim splitsize As Integer
             mReader = File.OpenText(TmpDir & "\DVbakconf.dvf")
             Parts = CInt(mReader.ReadLine)
             erName = mReader.ReadLine
-            BackupName = mReader.ReadLine
+            backupDate = mReader.ReadLine
             splitsize = CInt(mReader.ReadLine)
             mReader.Close()
-            If File.Exists(lstr & erName) Then
-                File.Copy(lstr & erName, TmpDir & "\" & erName, True)
+            If File.Exists(restorePointPath & erName) Then
+                File.Copy(restorePointPath & erName, TmpDir & "\" & erName, True)
             End If
             Parts -= 1
             Dim x As Integer
@@ -501,8 +501,8 @@ Partial Public Class frmbackupWoz
                 ' character before the dot is dropped to get the base name back, which holds for
                 ' part numbers 1 to 9.
                 erName = erName.Substring(0, erName.LastIndexOf(".")) & x.ToString & ".gbk"
-                If File.Exists(lstr & erName) Then
-                    File.Copy(lstr & erName, TmpDir & "\" & erName, True)
+                If File.Exists(restorePointPath & erName) Then
+                    File.Copy(restorePointPath & erName, TmpDir & "\" & erName, True)
                     erName = erName.Substring(0, erName.LastIndexOf(".") - 1) & ".gbk"
                 Else
                     MagicCD.EjectMedium()
@@ -541,7 +541,7 @@ Partial Public Class frmbackupWoz
 
 
             lblmessage.Text = "Restore completed successfully"
-            If createsafePoint(True) = False Then lblmessage.Text = "Restore failed due to errors "
+            If CreateSafePoint(True) = False Then lblmessage.Text = "Restore failed due to errors "
             Exit Sub
         Catch ex As Exception
             RevertSafePoint()
