@@ -104,15 +104,15 @@ Public Class Connect
 
             ' A missing "Description" value reads as "Nothing", which never equals "dhe
             ' addins".
-            Dim AppN1 As String = CStr(Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\word\Addins\Dheaddins.Connect")?.GetValue("Description", "Nothing"))
+            Dim wordDescription As String = CStr(Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\word\Addins\Dheaddins.Connect")?.GetValue("Description", "Nothing"))
 
-            Dim AppN2 As String = CStr(Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\excel\Addins\Dheaddins.Connect")?.GetValue("Description", "Nothing"))
+            Dim excelDescription As String = CStr(Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\excel\Addins\Dheaddins.Connect")?.GetValue("Description", "Nothing"))
 
-            Dim AppN3 As String = CStr(Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\PowerPoint\Addins\Dheaddins.Connect")?.GetValue("Description", "Nothing"))
+            Dim powerPointDescription As String = CStr(Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\PowerPoint\Addins\Dheaddins.Connect")?.GetValue("Description", "Nothing"))
 
             ' The button is added when any one of the three hosts carries the expected
             ' description, not only the current host.
-            If AppN1 = "dhe addins" Or AppN2 = "dhe addins" Or AppN3 = "dhe addins" Then
+            If wordDescription = "dhe addins" Or excelDescription = "dhe addins" Or powerPointDescription = "dhe addins" Then
                 '---------------------------------------------------------------------------
                 'Add a new button to the File menu.
                 '---------------------------------------------------------------------------

@@ -27,13 +27,11 @@ Module Module1
 
     Public Function openDBConnection(Optional ByVal retry As Boolean = True)
 
-        Dim myreg As Microsoft.Win32.Registry
-
         Dim strconn As New FirebirdSql.Data.Firebird.FbConnectionStringBuilder
 
         Try
 
-            Dim apppath As String = myreg.CurrentUser.OpenSubKey(("Software\IXTETOR"), False).GetValue("Apppath")
+            Dim apppath As String = Registry.CurrentUser.OpenSubKey("Software\IXTETOR", False).GetValue("Apppath")
             strconn.Database = apppath & "\db\docsdb.fdb"
             strconn.UserID = "SYSDBA"
             strconn.Password = "masterkey"
@@ -64,11 +62,8 @@ Module Module1
 
     End Function
     Public Sub SendMessageTomainform(ByVal num As Integer)
-        Dim Snflg As Integer
         Try
 
-            Dim structSend As New dataSend
-            Dim structReturned As New dataSend
             hwndTarget = VBNET_WindowHandle
 
             ' FindWindow returns zero when no window has the server title, and then no message is

@@ -181,16 +181,16 @@ Public Class frmAddins
                 txtFileName.Focus()
                 Exit Sub
             End If
-            Dim mystr As String
+            Dim extension As String
             Dim tempdir, filen As String
-            Dim path As FileInfo
+            Dim document As FileInfo
 
             If oHostApp.Name = "Microsoft Word" Then
-                path = New FileInfo(oHostApp.ActiveDocument.FullName)
+                document = New FileInfo(oHostApp.ActiveDocument.FullName)
                 If bolcheckextention = True Then
-                    mystr = ".doc"
+                    extension = ".doc"
                 Else
-                    mystr = path.Extension
+                    extension = document.Extension
                 End If
                 tempdir = System.IO.Path.GetTempPath()
                 If Not Directory.Exists(tempdir & "\DHEwork") Then
@@ -198,37 +198,37 @@ Public Class frmAddins
                 End If
                 ' GetTempPath ends with a separator, so the work folder is "<temp>DHEwork\".
                 tempdir = tempdir & "DHEwork\"
-                filen = txtFileName.Text & mystr
+                filen = txtFileName.Text & extension
                 Dim fi As New FileInfo(filen)
-                filecheck(tempdir, mystr)
+                filecheck(tempdir, extension)
             ElseIf oHostApp.Name = "Microsoft Excel" Then
-                path = New FileInfo(oHostApp.ActiveWorkbook.FullName)
+                document = New FileInfo(oHostApp.ActiveWorkbook.FullName)
                 If bolcheckextention = True Then
-                    mystr = ".xls"
+                    extension = ".xls"
                 Else
-                    mystr = path.Extension
+                    extension = document.Extension
                 End If
                 tempdir = System.IO.Path.GetTempPath()
                 If Not Directory.Exists(tempdir & "\DHEwork") Then
                     System.IO.Directory.CreateDirectory(tempdir & "\DHEwork")
                 End If
                 tempdir = tempdir & "DHEwork\"
-                filen = txtFileName.Text & mystr
+                filen = txtFileName.Text & extension
                 Dim fi As New FileInfo(filen)
-                filecheck(tempdir, mystr)
+                filecheck(tempdir, extension)
             ElseIf oHostApp.Name = "Microsoft PowerPoint" Then
-                path = New FileInfo(oHostApp.ActivePresentation.FullName)
+                document = New FileInfo(oHostApp.ActivePresentation.FullName)
                 If bolcheckextention = True Then
-                    mystr = ".ppt"
+                    extension = ".ppt"
                 Else
-                    mystr = path.Extension
+                    extension = document.Extension
                 End If
                 tempdir = System.IO.Path.GetTempPath()
                 If Not Directory.Exists(tempdir & "\DHEwork") Then
                     System.IO.Directory.CreateDirectory(tempdir & "\DHEwork")
                 End If
                 tempdir = tempdir & "DHEwork\"
-                filecheck(tempdir, mystr)
+                filecheck(tempdir, extension)
             End If
 
             dataadp.Dispose()
@@ -254,13 +254,13 @@ Public Class frmAddins
             ' can generate the INSERT used by Update.
             dataadp.Fill(ds, 0, 1, "MyImages")
             Dim newRow As DataRow = ds.Tables("MyImages").NewRow()
-            Dim imagefile As FileInfo
-            imagefile = New FileInfo(filename)
+            Dim newFile As FileInfo
+            newFile = New FileInfo(filename)
             fileID = GetMaxNo("Fileid", "container", "FLE", 15)
-            Dim wordTemplate As String
+            Dim savedName As String
             newRow("fileid") = fileID
             newRow("folderid") = folid
-            newRow("filename") = imagefile.Name
+            newRow("filename") = newFile.Name
             newRow("filedesc") = Trim(txtFileDesc.Text)
             newRow("fileextid") = "1"
             newRow("filedeleteflg") = "0"
@@ -270,20 +270,20 @@ Public Class frmAddins
             ' The saved file is named "<name> - <fileid><ext>", so "Budget.xlsx" with fileid X
             ' becomes "Budget - X.xlsx". The filename column keeps the plain name used for
             ' duplicate checks.
-            wordTemplate = imagefile.Name.Substring(0, imagefile.Name.LastIndexOf(".")) & " - " & newRow("Fileid") & imagefile.Extension
+            savedName = newFile.Name.Substring(0, newFile.Name.LastIndexOf(".")) & " - " & newRow("Fileid") & newFile.Extension
 
             If oHostApp.Name = "Microsoft Word" Then
-                oHostApp.ActiveDocument.SaveAs(filepath & wordTemplate)
+                oHostApp.ActiveDocument.SaveAs(filepath & savedName)
             ElseIf oHostApp.Name = "Microsoft Excel" Then
-                oHostApp.ActiveWorkbook.SaveAs(filepath & wordTemplate)
+                oHostApp.ActiveWorkbook.SaveAs(filepath & savedName)
             ElseIf oHostApp.Name = "Microsoft PowerPoint" Then
-                oHostApp.ActivePresentation.SaveAs(filepath & wordTemplate)
+                oHostApp.ActivePresentation.SaveAs(filepath & savedName)
             End If
 
             ' The size must be read after SaveAs, because the file does not exist in the work
             ' folder before it.
-            Dim path As FileInfo = New FileInfo(filepath & wordTemplate)
-            newRow("filesize") = path.Length
+            Dim savedFile As FileInfo = New FileInfo(filepath & savedName)
+            newRow("filesize") = savedFile.Length
 
             ds.Tables("MyImages").Rows.Add(newRow)
             System.Windows.Forms.Application.DoEvents()
@@ -301,7 +301,7 @@ Public Class frmAddins
             System.Windows.Forms.Application.DoEvents()
             ' Software\EDA must already exist under the current user. The value has the form
             ' "fileid/stored file name".
-            Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\EDA", True).SetValue("Filename", fileID & "/" & wordTemplate)
+            Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\EDA", True).SetValue("Filename", fileID & "/" & savedName)
 
             Me.Close()
             conn.Close()
