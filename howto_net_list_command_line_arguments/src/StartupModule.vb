@@ -71,7 +71,6 @@ Module StartupModule
 
             Dim connstr As New FirebirdSql.Data.Firebird.FbConnectionStringBuilder
             Dim pathstr As String
-            Dim Regkey As Microsoft.Win32.Registry
             Using key As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\EDA", False)
                 pathstr = CType(key.GetValue("Apppath"), String)
             End Using
@@ -104,10 +103,9 @@ Module StartupModule
     End Function
 
     Public Sub SendMessageTomainform(ByVal num As Integer)
-        Dim ptrnull As New IntPtr
         hwndTarget = VBNET_WindowHandle()
         ' A zero handle means no window was found, so nothing is sent.
-        If Not ptrnull.Equals(hwndTarget) Then
+        If Not IntPtr.Zero.Equals(hwndTarget) Then
             MessageId = RegisterWindowMessage(VBNET_WINDOWTITLE_SERVER)
             SendMessage(hwndTarget, MessageId, 2, num)
         End If

@@ -16,17 +16,17 @@ Partial Public Class frmAddins
     ''' "Photos\2020". Column 1 gets the new folderid on save and stays empty for folders that are
     ''' not inserted. Parents always come before their children. The bounds allow 10001 entries.
     ''' </summary>
-    Private folderArrary(10000, 1) As String
+    Private folderArray(10000, 1) As String
     ''' <summary>
     ''' One entry per chosen top folder, counted from 1: the offset just past the last backslash of
     ''' its full path. For "C:\Docs\Photos" this is 7 + 1 = 8, and Substring(8) gives "Photos".
     ''' </summary>
-    Private index1(100) As Integer
-    Private pnt As Integer
+    Private folderNameOffset(100) As Integer
+    Private folderEntries As Integer
     Private dataset1 As New DataSet
     Private dataadp1 As New FbDataAdapter
 
-    Private trvNode As String
+    Private targetTag As String
 
     ' declaration of the external sendmessage api function
     Private Declare Ansi Function PostMessage Lib "user32" Alias "PostMessageA" (ByVal hwnd As IntPtr, ByVal wMsg As IntPtr, ByVal wParam As Integer, ByVal lParam As Integer) As IntPtr
@@ -166,14 +166,14 @@ Partial Public Class frmAddins
 
     ''' <summary>
     ''' Fills ListBoxAddFile with full paths. Single files come first, then each chosen folder's
-    ''' files breadth first. Each subfolder's relative path goes into folderArrary. Entries that are
+    ''' files breadth first. Each subfolder's relative path goes into folderArray. Entries that are
     ''' neither file nor folder are dropped.
     ''' </summary>
     Function AddFolderFile()
         Dim collFile As New Collection
         Dim i As Integer
         Dim fs As New Scripting.FileSystemObjectClass
-        pnt = 0         'starts from bottom folder
+        folderEntries = 0         'starts from bottom folder
         firstFileCount = 0
         Try
             For i = 1 To collFolder.Count
@@ -189,14 +189,14 @@ Partial Public Class frmAddins
             For i = 1 To collFolder.Count
                 If fs.FolderExists(collFolder(1)) = True Then
                     cnt = cnt + 1
-                    index1(cnt) = collFolder(1).LastIndexOf("\") + 1
+                    folderNameOffset(cnt) = collFolder(1).LastIndexOf("\") + 1
                     DirListBox1.Path = collFolder(1)
 
                     collFolder.Remove(1)
                     collFile.Add(DirListBox1.Path)
                     FileListBox1.Path = DirListBox1.Path
-                    folderArrary(pnt, 0) = DirListBox1.Path.Substring(index1(cnt))
-                    pnt = pnt + 1
+                    folderArray(folderEntries, 0) = DirListBox1.Path.Substring(folderNameOffset(cnt))
+                    folderEntries = folderEntries + 1
                     Do
                         DirListBox1.Path = collFile(1)
                         FileListBox1.Path = DirListBox1.Path
@@ -213,8 +213,8 @@ Partial Public Class frmAddins
                         ' Subfolders are queued in collFile, so the walk continues level by level
                         ' until the queue is empty.
                         Do While DirListBox1.DirListCount <> 0
-                            folderArrary(pnt, 0) = (DirListBox1.DirList(0)).Substring(index1(cnt))
-                            pnt = pnt + 1
+                            folderArray(folderEntries, 0) = (DirListBox1.DirList(0)).Substring(folderNameOffset(cnt))
+                            folderEntries = folderEntries + 1
                             collFile.Add(DirListBox1.DirList(0))
                             DirListBox1.Items.RemoveAt(0)
                         Loop
@@ -238,94 +238,94 @@ Partial Public Class frmAddins
         Dim dr1 As FbDataReader
         Dim i As Integer
         Dim newFldrId As String, newFileId As String
-        Dim findCnt As Boolean
-        Dim replace As Boolean
+        Dim inserted As Boolean
+        Dim keepExisting As Boolean
         Try
             ' This is either a drawerid or a folderfooter, and new top folders use it as
             ' folderheader.
-            trvNode = tvfolder.SelectedNode.Tag
-            For i = 0 To pnt - 1
-                findCnt = False
+            targetTag = tvfolder.SelectedNode.Tag
+            For i = 0 To folderEntries - 1
+                inserted = False
                 ' LastIndexOf is -1 only for a chosen top folder. With Option Strict Off, StrComp
                 ' compares it as the text "-1".
-                If StrComp(folderArrary(i, 0).LastIndexOf("\"), -1, CompareMethod.Text) = 0 Then
+                If StrComp(folderArray(i, 0).LastIndexOf("\"), -1, CompareMethod.Text) = 0 Then
                     insCmd = New FbCommand("select * from folderstructure where folderheader=@folderheader and foldername=@foldername", conn)    'check if folder name exists
-                    insCmd.Parameters.Add("@folderheader", trvNode)
-                    insCmd.Parameters.Add("@foldername", folderArrary(i, 0))
+                    insCmd.Parameters.Add("@folderheader", targetTag)
+                    insCmd.Parameters.Add("@foldername", folderArray(i, 0))
 
                     dr1 = insCmd.ExecuteReader()
                     If dr1.Read Then
-                        If (MessageBox.Show("This folder already contains a folder name '" & folderArrary(i, 0) & "'" + Chr(13) + Chr(10) + "Do you want to replace this folder?", DHETitle, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = DialogResult.No) Then
+                        If (MessageBox.Show("This folder already contains a folder name '" & folderArray(i, 0) & "'" + Chr(13) + Chr(10) + "Do you want to replace this folder?", DHETitle, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = DialogResult.No) Then
                             ' True here means the user kept the existing folder, so this folder is
                             ' not inserted.
-                            replace = True
+                            keepExisting = True
                         Else
                             ' Yes removes the existing folder and everything under it, then a new
                             ' folder with the same name is inserted.
                             Delete4mDB(dr1.Item("Folderfooter"))        'Folder Name = dr1("Folderfooter")
-                            replace = False
+                            keepExisting = False
                         End If
                     Else
-                        replace = False
+                        keepExisting = False
                     End If
                     dr1.Close()
 
-                    If replace = False Then
+                    If keepExisting = False Then
                         ' The folder gets a new FDR id and a new FFI footer, and its children use
                         ' that footer as their header.
                         newFldrId = GetMaxNo("folderid", "folderstructure", "FDR", 15)
                         insCmd = New FbCommand("insert into Folderstructure (folderid,folderheader,foldername,folderfooter,folderdeleteflg,folderdesc) " & _
                         "values(@folderid,@folderheader,@foldername,@folderfooter, 0,@folderdesc)", conn)
                         insCmd.Parameters.Add("@folderid", newFldrId)
-                        insCmd.Parameters.Add("@folderheader", trvNode)
-                        insCmd.Parameters.Add("@foldername", folderArrary(i, 0))
+                        insCmd.Parameters.Add("@folderheader", targetTag)
+                        insCmd.Parameters.Add("@foldername", folderArray(i, 0))
                         insCmd.Parameters.Add("@folderfooter", GetMaxNo("folderfooter", "folderstructure", "FFI", 15))
                         insCmd.Parameters.Add("@folderdesc", Trim(txtDescription.Text))
                         insCmd.ExecuteNonQuery()
                         ' Recorded so subfolders found later can look up this folder's footer.
-                        folderArrary(i, 1) = newFldrId
-                        findCnt = True
+                        folderArray(i, 1) = newFldrId
+                        inserted = True
                     End If
 
                 End If
 
-                ' replace is not reset for nested entries. Subfolders of a top folder the user
+                ' keepExisting is not reset for nested entries. Subfolders of a top folder the user
                 ' declined inherit True and are skipped along with it.
-                If replace = False Then     'if user does not replace the folder name
-                    If findCnt = False Then     'if not found folder record insert folder from bottom up
+                If keepExisting = False Then     'if user does not replace the folder name
+                    If inserted = False Then     'if not found folder record insert folder from bottom up
                         Dim lstCnt As Integer
-                        Dim fldname As String
-                        Dim Rfldname As String
+                        Dim parentPath As String
+                        Dim folderName As String
                         Dim i1 As Integer
-                        Dim findName As String
+                        Dim parentFooter As String
 
-                        lstCnt = pnt
-                        fldname = folderArrary(i, 0)
+                        lstCnt = folderEntries
+                        parentPath = folderArray(i, 0)
                         ' The last path segment is found with two reversals. "Photos\2020\May"
-                        ' gives "May", and fldname becomes "Photos\2020", the parent entry to
+                        ' gives "May", and parentPath becomes "Photos\2020", the parent entry to
                         ' search for.
-                        Rfldname = StrReverse(fldname)
-                        Rfldname = StrReverse(Rfldname.Substring(0, Rfldname.IndexOf("\")))
-                        fldname = fldname.Substring(0, fldname.LastIndexOf("\"))    'search for the header of folder
+                        folderName = StrReverse(parentPath)
+                        folderName = StrReverse(folderName.Substring(0, folderName.IndexOf("\")))
+                        parentPath = parentPath.Substring(0, parentPath.LastIndexOf("\"))    'search for the header of folder
 
                         ' Breadth-first order puts the parent entry before this one, so its column
                         ' 1 is already filled if it was inserted.
                         For i1 = 0 To lstCnt - 1
-                            If StrComp(fldname, folderArrary(i1, 0), CompareMethod.Text) = 0 Then    'if header folder found
+                            If StrComp(parentPath, folderArray(i1, 0), CompareMethod.Text) = 0 Then    'if header folder found
                                 insCmd = New FbCommand("select folderfooter from folderstructure where folderid=@folderid", conn)
-                                insCmd.Parameters.Add("@folderid", folderArrary(i1, 1))
-                                findName = insCmd.ExecuteScalar
+                                insCmd.Parameters.Add("@folderid", folderArray(i1, 1))
+                                parentFooter = insCmd.ExecuteScalar
                                 newFldrId = GetMaxNo("folderid", "folderstructure", "FDR", 15)
                                 insCmd = New FbCommand("insert into Folderstructure (folderid,folderheader,foldername,folderfooter,folderdeleteflg,folderdesc) " & _
                                 "values(@folderid,@folderheader,@foldername,@folderfooter,0,@folderdesc)", conn)
                                 insCmd.Parameters.Add("@folderid", newFldrId)
-                                insCmd.Parameters.Add("@folderheader", findName)
-                                insCmd.Parameters.Add("@foldername", Rfldname)
+                                insCmd.Parameters.Add("@folderheader", parentFooter)
+                                insCmd.Parameters.Add("@foldername", folderName)
                                 insCmd.Parameters.Add("@folderfooter", GetMaxNo("folderfooter", "folderstructure", "FFI", 15))
                                 insCmd.Parameters.Add("@folderdesc", Trim(txtDescription.Text))
                                 insCmd.ExecuteNonQuery()
 
-                                folderArrary(i, 1) = newFldrId
+                                folderArray(i, 1) = newFldrId
                                 ' The path comparison ignores case, and the first matching entry
                                 ' wins.
                                 Exit For     'exit loop when found
@@ -335,7 +335,7 @@ Partial Public Class frmAddins
                 End If
             Next i
             ' Files are stored only after all folder rows exist, because each file takes its
-            ' folder id from folderArrary.
+            ' folder id from folderArray.
             addFileData(ListBoxAddFile)
 
             insCmd = Nothing
@@ -355,22 +355,22 @@ Partial Public Class frmAddins
 
     Sub addFileData(ByVal listbox1 As ListBox)
         Dim insCmd As FbCommand
-        Dim findCnt As Boolean
-        Dim newFile As Boolean
+        Dim storeFile As Boolean
+        Dim replacing As Boolean
         Dim folderId As String
-        Dim seFileName As String
-        Dim collFile As Boolean
+        Dim fileId As String
+        Dim folderSkipped As Boolean
         Dim fs As New Scripting.FileSystemObjectClass
         Dim foldercnt As Integer = 1
-        Dim sename As String
+        Dim folderPrefix As String
         Dim i As Integer
         Dim fdrname As String
-        Dim folderCounter As Integer = pnt
+        Dim folderCounter As Integer = folderEntries
         Dim singleFiles As Integer = firstFileCount
         Dim ppCnt As Integer
         Dim FldName As String
         Dim RfileName As String
-        Dim extract As String
+        Dim lastFolder As String
         Dim sql As String
         Dim sql2 As String
 
@@ -392,36 +392,36 @@ Partial Public Class frmAddins
                 ' folders.
                 If firstFileCount < 1 Then   'insert each file from list folder
                     fdrname = listbox1.Items(0)
-                    fdrname = fdrname.Substring(index1(foldercnt))
+                    fdrname = fdrname.Substring(folderNameOffset(foldercnt))
                     RfileName = StrReverse(fdrname)
                     RfileName = StrReverse(RfileName.Substring(0, RfileName.IndexOf("\")))
                     FldName = fdrname.Substring(0, fdrname.LastIndexOf("\"))
                     LblFileName.Text = listbox1.Items(0)
-                    ' extract holds the last matched folder, so consecutive files in one folder
-                    ' skip the search. collFile True marks a folder with no new id, and its files
+                    ' lastFolder holds the last matched folder, so consecutive files in one folder
+                    ' skip the search. folderSkipped True marks a folder with no new id, and its files
                     ' are not stored.
-                    If StrComp(extract, FldName, CompareMethod.Text) <> 0 Then     'same file name nor create new record folder id
+                    If StrComp(lastFolder, FldName, CompareMethod.Text) <> 0 Then     'same file name nor create new record folder id
 
                         For ppCnt = 0 To folderCounter - 1
-                            If StrComp(folderArrary(ppCnt, 0), FldName, CompareMethod.Text) = 0 Then
-                                extract = folderArrary(ppCnt, 0)
-                                folderId = folderArrary(ppCnt, 1)
+                            If StrComp(folderArray(ppCnt, 0), FldName, CompareMethod.Text) = 0 Then
+                                lastFolder = folderArray(ppCnt, 0)
+                                folderId = folderArray(ppCnt, 1)
 
                                 If folderId = "" Then
 
-                                    collFile = True
+                                    folderSkipped = True
                                 Else
-                                    collFile = False
+                                    folderSkipped = False
                                 End If
                                 Exit For    'exit loop once folder found
                             End If
                         Next
                     End If
-                    findCnt = True
+                    storeFile = True
                 Else
                     firstFileCount = firstFileCount - 1
                     insCmd = New FbCommand("select folderid from folderstructure where folderfooter=@folderfooter", conn)
-                    insCmd.Parameters.Add("@folderfooter", trvNode)
+                    insCmd.Parameters.Add("@folderfooter", targetTag)
                     folderId = insCmd.ExecuteScalar
                     RfileName = StrReverse(listbox1.Items(0))
                     RfileName = StrReverse(RfileName.Substring(0, RfileName.IndexOf("\")))
@@ -430,49 +430,49 @@ Partial Public Class frmAddins
                     insCmd.Parameters.Add("@filename", RfileName)
                     ' A match means an undeleted file with this name is already in the target
                     ' folder. No skips the file. Yes deletes that row and reuses its fileid, and
-                    ' newFile True means keep that id.
+                    ' replacing True means keep that id.
                     If insCmd.ExecuteScalar <> "" Then
 
                         If MessageBox.Show("The Folder already contains a file name '" & RfileName & "'" + Chr(13) + Chr(10) + "Do you want to replace this folder", "Docsvault", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = DialogResult.No Then
 
-                            findCnt = False
+                            storeFile = False
                         Else
-                            findCnt = True
-                            newFile = True
-                            seFileName = insCmd.ExecuteScalar
+                            storeFile = True
+                            replacing = True
+                            fileId = insCmd.ExecuteScalar
                             dataadp.DeleteCommand = New FbCommand("delete from container where fileid=@fileid", conn)
-                            dataadp.DeleteCommand.Parameters.Add("@fileid", seFileName)
+                            dataadp.DeleteCommand.Parameters.Add("@fileid", fileId)
                             dataadp.DeleteCommand.ExecuteNonQuery()
                         End If
                     Else
-                        findCnt = True
-                        newFile = False
+                        storeFile = True
+                        replacing = False
                     End If
                     insCmd.Dispose()
                 End If
 
 
-                ' findCnt False means the user kept the existing file.
-                If findCnt = True And collFile = False Then   'insert file found record folder id
+                ' storeFile False means the user kept the existing file.
+                If storeFile = True And folderSkipped = False Then   'insert file found record folder id
 
-                    Dim FileStream As New System.IO.FileStream(listbox1.Items(0), System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.Read)
+                    Dim stream As New System.IO.FileStream(listbox1.Items(0), System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.Read)
 
                     ' The upper bound is Length - 1. An empty file gives -1, which makes a
                     ' zero-length array.
-                    Dim binaryData(FileStream.Length - 1) As Byte
+                    Dim binaryData(stream.Length - 1) As Byte
 
-                    FileStream.Read(binaryData, 0, FileStream.Length)
+                    stream.Read(binaryData, 0, stream.Length)
 
-                    FileStream.Close()
+                    stream.Close()
 
                     Dim dRow As DataRow = dataset1.Tables("MyImages").NewRow
 
                     ' A replaced file keeps its old fileid; any other file draws a new FLE id.
-                    If newFile = False Then
-                        seFileName = GetMaxNo("Fileid", "container", "FLE", 15)
+                    If replacing = False Then
+                        fileId = GetMaxNo("Fileid", "container", "FLE", 15)
                     End If
-                    newFile = False
-                    dRow("fileid") = seFileName
+                    replacing = False
+                    dRow("fileid") = fileId
                     dRow("folderid") = folderId
                     dRow("filename") = RfileName
                     dRow("filedesc") = Trim(txtDescription.Text)
@@ -499,14 +499,14 @@ Partial Public Class frmAddins
                 ' Lets the label and list repaint during a long import. Other form events can also
                 ' run in the middle of the loop.
                 System.Windows.Forms.Application.DoEvents()
-                ' sename is the part of the path before the current top folder's name. When the
+                ' folderPrefix is the part of the path before the current top folder's name. When the
                 ' next entry no longer starts with it, the next chosen folder's files begin and
                 ' foldercnt moves to that folder's offset. Folders with the same parent have equal
                 ' offsets. Single files belong to no chosen folder and move nothing.
                 If i >= singleFiles Then
-                    sename = fdrname.Remove(index1(foldercnt), fdrname.Length - index1(foldercnt))
+                    folderPrefix = fdrname.Remove(folderNameOffset(foldercnt), fdrname.Length - folderNameOffset(foldercnt))
                     If listbox1.Items.Count > 0 Then
-                        If listbox1.Items(0).StartsWith(sename) Then
+                        If listbox1.Items(0).StartsWith(folderPrefix) Then
                         Else
                             foldercnt = foldercnt + 1
                         End If
