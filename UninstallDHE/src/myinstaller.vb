@@ -77,9 +77,9 @@ Imports System.Management
             Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\IXTETOR", False)
 
 
-            Dim AplicactionPath As String
-            AplicactionPath = System.Environment.GetFolderPath(System.Environment.SpecialFolder.SendTo)
-            RemoveShortCutOnSendto(AplicactionPath)
+            Dim sendToPath As String
+            sendToPath = System.Environment.GetFolderPath(System.Environment.SpecialFolder.SendTo)
+            RemoveShortCutOnSendto(sendToPath)
 
             ' The Office cache files of the current user; a file or folder that is not there is
             ' skipped.
@@ -126,7 +126,7 @@ Imports System.Management
         Dim FSName As String ' Buffer for the file system name.
         Dim VolSN As Integer ' Volume Serial Number
         Dim FSFlags As Integer ' File System Flags
-        Dim Result As Integer
+        Dim MaxComponentLength As Integer
         Dim FSStart As Short
         Dim TestDrive As String
 
@@ -146,12 +146,12 @@ Imports System.Management
         ' Create buffers of the required sizes
         FSName = New String(vbNullChar, 255)
         VolumeName = New String(vbNullChar, 255)
-        Result = 0
+        MaxComponentLength = 0
         FSFlags = 0
         ' The return code is not checked. If the call fails, for example on an empty drive, FSName
         ' stays all nulls and this function returns "".
         ret = GetVolumeInformation(TestDrive, VolumeName, 255, VolSN, _
-                            Result, FSFlags, FSName, 255)
+                            MaxComponentLength, FSFlags, FSName, 255)
         ' Extract the name
         FSStart = InStr(FSName, vbNullChar)
         ' For "FAT32" followed by nulls, InStr gives 6 and Left keeps 5 characters. An all-null
@@ -169,11 +169,11 @@ Imports System.Management
             Dim allDrives() As System.String = _
                        System.IO.Directory.GetLogicalDrives()
 
-            Dim operandType As System.Collections.IEnumerator = _
+            Dim drive As System.Collections.IEnumerator = _
                 allDrives.GetEnumerator()
-            Do While (operandType.MoveNext())
+            Do While (drive.MoveNext())
                 ' The loop stops at the first FAT32 drive, so the warning appears at most once.
-                If (FileSystemName(operandType.Current) = "FAT32") Then
+                If (FileSystemName(drive.Current) = "FAT32") Then
                     MsgBox("One or more drives on your PC is formatted with FAT32 partition. Please note the maximum file size supported by a FAT32 partition is 4 GB. Since Melranex uses a single database file to store all your information,it is recommended to install Melranex on a drive with NTFS partition to avoid this limitation.", MsgBoxStyle.Information, DHETitle)
                     Exit Do
                 End If
@@ -193,15 +193,15 @@ Imports System.Management
             Dim allDrives() As System.String = _
                                   System.IO.Directory.GetLogicalDrives()
 
-            Dim operandType As System.Collections.IEnumerator = _
+            Dim drive As System.Collections.IEnumerator = _
                 allDrives.GetEnumerator()
 
-            Do While (operandType.MoveNext())
-                If (FileSystemName(operandType.Current) = "FAT32") Then
+            Do While (drive.MoveNext())
+                If (FileSystemName(drive.Current) = "FAT32") Then
                     MsgBox("One or more drives on your PC is formatted with FAT32 partition. Please note the maximum file size supported by a FAT32 partition is 4 GB. Since Melranex uses a single database file to store all your information,it is recommended to install Melranex on a drive with NTFS partition to avoid this limitation.", MsgBoxStyle.Information, DHETitle)
 
                     Exit Do
-                ElseIf FileSystemName(operandType.Current) = "NTFS" Then
+                ElseIf FileSystemName(drive.Current) = "NTFS" Then
                     MsgBox("NTFS")
                 End If
             Loop
