@@ -24,7 +24,6 @@ Module ModBackup
     Public Title As String = "Docsvault Office Edition"
     Friend ImageFileName() As String = {"BackUp.png", "CD.gif", "CDRestore.gif", "File.gif", "FileRestore.gif", "Restore.png", "CD.png", "CDRestore.png", "File.png", "FileRestore.png"}
     Friend Sub LoadCustomImages()
-        Dim ResourceName As String = Reflection.Assembly.GetExecutingAssembly().GetName().Name.ToString
         Dim BitmapStream As Stream
         Dim CurAssm As Reflection.Assembly = Reflection.Assembly.GetExecutingAssembly()
 
@@ -86,27 +85,27 @@ Module ModBackup
                         Rename(DBPath & "\DV Docs\temp.fdb", DBPath & "\DV Docs\docsdb.fdb")
                     Catch ex As Exception
 
-                        Dim frms As New frmStart
-                        frms.ShowDialog()
+                        Dim startForm As New frmStart
+                        startForm.ShowDialog()
                     End Try
 
-                    Dim arr() As String
-                    Dim strr As String
-                    strr = Registry.CurrentUser.OpenSubKey("Software\IXTETOR", False).GetValue("SchSetting")
+                    Dim fields() As String
+                    Dim schSetting As String
+                    schSetting = Registry.CurrentUser.OpenSubKey("Software\IXTETOR", False).GetValue("SchSetting")
 
                     ' SchSetting holds filename, location, split flag and size index, in that
                     ' order. Fewer than four fields throws, and the outer handler reports it.
-                    arr = Split(strr, ",")
+                    fields = Split(schSetting, ",")
 
 
 
                     frmNewbackup = New frmbackupWoz
-                    frmNewbackup.txtFilename.Text = arr(0)
-                    frmNewbackup.txtLocation.Text = arr(1)
-                    ' The text "True" or "False" converts to Boolean here; arr(3) converts to an
+                    frmNewbackup.txtFilename.Text = fields(0)
+                    frmNewbackup.txtLocation.Text = fields(1)
+                    ' The text "True" or "False" converts to Boolean here; fields(3) converts to an
                     ' integer index.
-                    frmNewbackup.ChkSplit.Checked = arr(2)
-                    frmNewbackup.cmbfilesize.SelectedIndex = arr(3)
+                    frmNewbackup.ChkSplit.Checked = fields(2)
+                    frmNewbackup.cmbfilesize.SelectedIndex = fields(3)
                     frmNewbackup.optbackupnow.Checked = True
                     frmNewbackup.TBbackup.SelectedIndex = 2
                     flagSchedule = True
