@@ -17,7 +17,12 @@ export MONO_IOMAP=all
 export HOME="$(mktemp -d)"
 passed=0; failed=0
 for t in bin/*.Tests.dll; do
-    out="$(xvfb-run -a mono "$runner" "$t" -parallel none -noshadow 2>&1)" || true
+    # Mono now and then hangs unloading the runner's app domain after the last test (seen here):
+    # such a run is stopped and run once more.
+    for try in 1 2; do
+        out="$(timeout 300 xvfb-run -a mono "$runner" "$t" -parallel none -noshadow 2>&1)" || true
+        echo "$out" | grep -q "Total: " && break
+    done
     echo "$out"
     total=$(echo "$out" | sed -n 's/.*Total: \([0-9]*\), Errors: \([0-9]*\), Failed: \([0-9]*\), Skipped: \([0-9]*\).*/\1 \2 \3 \4/p')
     [ -n "$total" ] || { echo "$t: no result"; failed=$((failed + 1)); continue; }
